@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports Microsoft.Win32
-Imports Microsoft.VisualBasic.CallType
 Imports Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 Imports System.Drawing.Printing
 Imports Microsoft.VisualBasic.FileIO

@@ -52,7 +52,7 @@ Public Class Regras
     End Function
 
     Private Function AtualizaCampos() As Object
-        Dim Regras As New Caixa.Model.Regras
+        Dim Regras As New Model.Regras
         ' cfop, compoeTotal, estado, natureza, operacaoPropria, permiteIcms and pessoa have no
         ' DBNull check, so a NULL in any of them throws here.
         Regras.cfop = MyDR("cfop")

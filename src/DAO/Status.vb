@@ -57,7 +57,7 @@ Public Class Status
     End Function
 
     Private Function AtualizaCampos() As Object
-        Dim Retorno As New Caixa.Model.Status
+        Dim Retorno As New Model.Status
         ' A NULL NFCe is returned as 0.
         If IsDBNull(MyDR("NFCe")) Then
             Retorno.NFCe = 0

@@ -40,7 +40,7 @@ Public Class Usuario
     End Function
 
     Private Function AtualizaCampos() As Object
-        Dim usuario As New Caixa.Model.usuarios
+        Dim usuario As New Model.usuarios
         usuario.idUsuario = MyDR("idUsuario")
         usuario.Nome = MyDR("usuario")
 

@@ -38,7 +38,7 @@ Public Class Vendedores
 
 
     Private Function AtualizaCampos() As Object
-        Dim vendedor As New Caixa.Model.Vendedores
+        Dim vendedor As New Model.Vendedores
         vendedor.Código = MyDR("código")
         vendedor.Nome = MyDR("nome")
 
