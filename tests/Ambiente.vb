@@ -1,0 +1,56 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Mono.Data.Sqlite
+
+' Test helpers: a data folder made from the shipped schema, and the closing of the message boxes that the code shows.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+Public Module Ambiente
+    Public ReadOnly Pasta As String = AppDomain.CurrentDomain.BaseDirectory
+    Public Mensagens As New List(Of String)
+    Private WithEvents Relogio As New Timer With {.Interval = 100}
+
+    ' Lays out Empresa.mdb, Loja.mdb, SAT.mdb and NFe01.mdb from src/Schema and an empty estoque.ini.
+    Sub PrepararDados(Optional ini As String = "")
+        For Each banco In {"Empresa", "Loja", "SAT", "NFe01"}
+            Dim arquivo = Path.Combine(Pasta, banco & ".mdb")
+            File.Delete(arquivo)
+            Executar(arquivo, File.ReadAllText(Path.Combine(Pasta, "Schema", banco & ".sql")))
+        Next
+        Executar(Path.Combine(Pasta, "Empresa.mdb"), "update empresa set bancodedados = '" & Path.Combine(Pasta, "Loja.mdb").Replace("/", "\") & "'")
+        File.WriteAllText(Path.Combine(Pasta, "estoque.ini"), ini)
+        ArquivoIni = Pasta & "estoque.ini"
+        Mensagens.Clear()
+        Relogio.Start()
+    End Sub
+
+    Sub Executar(arquivo As String, sql As String)
+        Using c As New SqliteConnection("Data Source=" & arquivo)
+            c.Open()
+            Using cm = c.CreateCommand()
+                cm.CommandText = sql
+                cm.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Function Consultar(banco As String, sql As String) As Object
+        Using c As New SqliteConnection("Data Source=" & Path.Combine(Pasta, banco & ".mdb"))
+            c.Open()
+            Using cm = c.CreateCommand()
+                cm.CommandText = sql
+                Return cm.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ' Closes every message box that the code under test opens, keeping its text in Mensagens.
+    Private Sub Relogio_Tick(sender As Object, e As EventArgs) Handles Relogio.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim campo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Mensagens.Add(If(campo?.GetValue(f), f.Text).ToString())
+                f.Close()
+            End If
+        Next
+    End Sub
+End Module
