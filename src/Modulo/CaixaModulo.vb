@@ -40,53 +40,131 @@ Module CaixaModulo
     End Function
 
     Function Fu_le_Meuini(ByVal VL_Sec As String, ByVal VL_Key As String, ByVal VL_Size As Integer) As String
-        Return ""
+        On Error GoTo Err_Fu_le_Meuini
+        Dim VL_Default As String
+        Dim VL_triStr As String
+        Dim VL_Len As Integer
+        Dim mArquivoIniCaixa As String
+        VL_Default = ""
+        VL_triStr = Space(VL_Size)
+        VL_Len = Len(VL_triStr)
+        mArquivoIniCaixa = ArquivoIni
+
+        GetPrivateProfileString(VL_Sec, VL_Key, VL_Default, VL_triStr, VL_Len, mArquivoIniCaixa)
+        VL_triStr = VL_triStr.Trim.Replace(vbNullChar, "")
+        Fu_le_Meuini = VL_triStr
+        Exit Function
+
+Err_Fu_le_Meuini:
+        Fu_le_Meuini = VL_Default
+        Resume Next
+
     End Function
 
     Sub EscreveIni(secao As String, chave As String, valor As String)
+        WritePrivateProfileString(secao, chave, valor, ArquivoIni)
     End Sub
 
+    ' Data para literal do SQL Server conforme TipoDataSql da empresa (DMY, MDY); senão yyyyMMdd.
     Function ConverteDataSQL(d As Date) As String
-        Return ""
+        Select Case UCase(Trim(TipoDataSql))
+            Case "DMY" : Return Format(d, "dd/MM/yyyy")
+            Case "MDY" : Return Format(d, "MM/dd/yyyy")
+            Case Else : Return Format(d, "yyyyMMdd")
+        End Select
     End Function
 
+    ' Embaralha/desembaralha a senha (a mesma chamada faz e desfaz).
     Function CripSenha(senha As String) As String
-        Return senha
+        Dim r As String = ""
+        For Each c As Char In StrReverse(senha)
+            r &= If(AscW(c) >= 33 AndAlso AscW(c) <= 126, ChrW(159 - AscW(c)), c)
+        Next
+        Return r
     End Function
 
     Function EliminaPontoseBarras(s As String) As String
-        Return s
+        Return Replace(Replace(Replace(s, ".", ""), "/", ""), "-", "")
     End Function
 
     Function Ean13(codigo As String) As Boolean
-        Return False
+        codigo = Trim(codigo)
+        If Not codigo Like "#############" Then Return False
+        Dim soma As Integer
+        For i As Integer = 0 To 11
+            soma += Val(codigo(i)) * If(i Mod 2 = 0, 1, 3)
+        Next
+        Return (10 - soma Mod 10) Mod 10 = Val(codigo(12))
     End Function
 
     Function RetornaNúmero(s As String) As String
-        Return s
+        Dim r As String = ""
+        For Each c As Char In If(s, "")
+            If c Like "#" Then r &= c
+        Next
+        Return r
     End Function
 
     Function SubstituiAcentos(s As String) As String
-        Return s
+        Const De As String = "áàâãäéèêëíìîïóòôõöúùûüçñÁÀÂÃÄÉÈÊËÍÌÎÏÓÒÔÕÖÚÙÛÜÇÑ"
+        Const Para As String = "aaaaaeeeeiiiiooooouuuucnAAAAAEEEEIIIIOOOOOUUUUCN"
+        Dim r As String = ""
+        For Each c As Char In If(s, "")
+            r &= If(De.IndexOf(c) >= 0, Para(De.IndexOf(c)), c)
+        Next
+        Return r
     End Function
 
     Function TrocaPontoVirgula(s As String) As String
-        Return s
+        Return Replace(s, ",", ".")
     End Function
 
+    ' Filtro de teclas do combo de empresas: só passam Enter, Esc, Backspace e Tab.
     Function Sonada(keyAscii As Integer) As Short
-        Return keyAscii
+        If keyAscii < 32 Then Return keyAscii
+        Return 0
     End Function
 
     Sub DeletarArquivosAntigos(pasta As String, mascara As String)
+        If Not Directory.Exists(pasta) Then Exit Sub
+        For Each arquivo As String In Directory.GetFiles(pasta, mascara)
+            Try
+                File.Delete(arquivo)
+            Catch
+            End Try
+        Next
     End Sub
 
+    ' Registra em PedidosSAT (SAT.mdb) o CF-e emitido: contador, pedido, flag, nCFe (nCF da chave) e Valor.
     Sub InserirRegistroSAT(valor As Decimal, pedido As Integer)
+        Try
+            ConexaoSAT = New OleDbConnection(ConnectionStringSAT)
+            If CriarLançamentosSAT Then
+                Sql = "insert into PedidosSAT (contador, pedido, flag, nCFe, Valor) values (?, ?, ?, ?, ?)"
+            Else
+                Sql = "insert into PedidosSAT (pedido, flag, nCFe, Valor) values (?, ?, ?, ?)"
+            End If
+            cmd = New OleDbCommand(Sql, ConexaoSAT)
+            If CriarLançamentosSAT Then cmd.Parameters.AddWithValue("?", contadorSAT)
+            cmd.Parameters.AddWithValue("?", pedido)
+            cmd.Parameters.AddWithValue("?", "1")
+            cmd.Parameters.AddWithValue("?", CInt(Val(Mid(RetornaNúmero(ws_chave), 32, 6))))
+            cmd.Parameters.AddWithValue("?", valor)
+            ConexaoSAT.Open()
+            cmd.ExecuteNonQuery()
+            If CriarLançamentosSAT Then contadorSAT += 1
+        Catch ex As Exception
+            MsgBox("Erro inserindo registro no SAT. " & ex.Message, MsgBoxStyle.Critical)
+        Finally
+            If ConexaoSAT IsNot Nothing AndAlso ConexaoSAT.State = ConnectionState.Open Then ConexaoSAT.Close()
+        End Try
     End Sub
 
     Sub SetPrinterDefault(nome As String)
+        SetDefaultPrinter(nome)
     End Sub
 
     Sub log(texto As String, arquivo As String)
+        File.AppendAllText(arquivo, texto & vbCrLf)
     End Sub
 End Module
