@@ -41,6 +41,7 @@ Partial Public Class Caixa
             ' The configured printer becomes the Windows default only while printing. It is set
             ' back to ImpressoraPadrão after EndDoc, and only when the same key is non-empty.
             If Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim <> "" Then
+                ImpressoraPadrão = GetDefaultPrinter()
                 SetPrinterDefault(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
             End If
 

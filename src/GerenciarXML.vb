@@ -34,6 +34,7 @@ Public Class GerenciarXML
         ' by the year. The trailing backslash is part of the value.
         tempPathXML = App_Path() & "\NFC-e\XML\" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & "\"
         Label2.Text = tempPathXML
+        Directory.CreateDirectory(tempPathXML)
         For Each i In DataGridView1.Rows
             ' The first row with a null número, or the new-row placeholder, ends the loop, so rows
             ' after it are never checked.
@@ -485,6 +486,7 @@ Public Class GerenciarXML
         Dim chave As String
         Cursor = Cursors.WaitCursor
         tempPathXML = PastaSistema & "\Nfe\XML\" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & "\"
+        Directory.CreateDirectory(tempPathXML)
 
         ' Builds a fixed-position text record. Field widths come from Mid limits and Space
         ' padding, so changing one length moves every field after it.

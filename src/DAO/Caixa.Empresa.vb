@@ -377,6 +377,20 @@ Namespace DAO
 
             End If
 
+            ' h and NomeEmpresa are the razão social under the names the printing code reads.
+            Empresa.h = Empresa.Empresa
+            Empresa.NomeEmpresa = Empresa.Empresa
+
+            If (IsDBNull(MyDR.Item("Identificadores"))) Then
+
+                Empresa.Identificadores = ""
+
+            Else
+
+                Empresa.Identificadores = MyDR.Item("Identificadores")
+
+            End If
+
             Return Empresa
 
         End Function

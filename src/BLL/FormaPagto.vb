@@ -1,0 +1,7 @@
+Namespace BLL
+
+    Public Class FormaPagto
+
+    End Class
+
+End Namespace

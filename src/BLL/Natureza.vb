@@ -1,0 +1,7 @@
+Namespace BLL
+
+    Public Class Natureza
+
+    End Class
+
+End Namespace

@@ -1,0 +1,15 @@
+Namespace BLL
+
+    Public Class Pedidos
+
+        Public Function ConsultarPedido(ByVal numero As String) As List(Of Model.Pedidos)
+            Return New DAO.Pedidos().ConsultarPedido(numero)
+        End Function
+
+        Public Function ConsultarPedidoItens(ByVal numero As String) As List(Of Model.Pedidos)
+            Return New DAO.Pedidos().ConsultarPedidoItens(numero)
+        End Function
+
+    End Class
+
+End Namespace

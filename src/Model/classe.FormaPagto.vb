@@ -1,0 +1,5 @@
+Namespace Model
+    Public Class FormaPagto
+
+    End Class
+End Namespace

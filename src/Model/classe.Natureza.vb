@@ -1,0 +1,5 @@
+Namespace Model
+    Public Class Natureza
+
+    End Class
+End Namespace

@@ -1,0 +1,6 @@
+Namespace Model
+    Public Class Status
+        Public Property NFCe As Integer
+
+    End Class
+End Namespace

@@ -1,0 +1,5 @@
+' Stands in for the BarcodeLib library (the program only constructs a Barcode).
+Namespace Global.BarcodeLib
+    Public Class Barcode
+    End Class
+End Namespace
