@@ -1,5 +1,3 @@
-Imports Caixa.CaixaModulo
-
 Partial Public Class Caixa
     Inherits System.Windows.Forms.Form
 

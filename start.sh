@@ -1,0 +1,22 @@
+#!/usr/bin/env bash
+# Starts Caixa with its stand-ins: ./start.sh [empresa usuario]
+# On first use lays out the data folder (CAIXA_DADOS, default ./dados): the program, the databases made from
+# src/Schema, estoque.ini and the fiscal monitor stand-in's folder.
+set -e
+cd "$(dirname "$0")"
+D=$(realpath -m "${CAIXA_DADOS:-dados}")
+W=$(echo "$D" | tr / '\\')
+mkdir -p "$D"
+dotnet build src/Caixa.vbproj -nologo -v q -o "$D" >/dev/null
+dotnet build stubs/ACBrMonitor/ACBrMonitor.vbproj -nologo -v q -o "$D/ACBrMonitor" >/dev/null
+dotnet build stubs/compactarpasta/compactarpasta.vbproj -nologo -v q -o "$D/compactarpasta" >/dev/null
+cp "$D/compactarpasta/compactarpasta.exe" "$D/compactarpasta.ex"
+ln -sf Caixa.exe "$D/caixa.exe"   # the title reads the date of caixa.exe; Linux names are case-sensitive
+for b in Empresa Loja SAT NFe01; do
+  [ -f "$D/$b.mdb" ] || sqlite3 "$D/$b.mdb" < "src/Schema/$b.sql"
+done
+sqlite3 "$D/Empresa.mdb" "update empresa set bancodedados = '$W\\Loja.mdb' where bancodedados = 'Loja.mdb'"
+[ -f "$D/estoque.ini" ] || printf '[caixa]\r\nPathAcBrNfeMonitor=%s\\ACBrMonitor\r\n[NotaFiscal]\r\nPathAcBrNfeMonitor=%s\\ACBrMonitor\r\n' "$W" "$W" > "$D/estoque.ini"
+export LANG=pt_BR.UTF-8 MONO_IOMAP=all
+pgrep -f "$D/ACBrMonitor/ACBrMonitor.exe" >/dev/null || (cd "$D/ACBrMonitor" && mono "$D/ACBrMonitor/ACBrMonitor.exe" &)
+cd "$D" && exec mono Caixa.exe "${@:-1}" "${2:-1}"
