@@ -5,7 +5,7 @@ Imports Mono.Data.Sqlite
 ' Test helpers: a data folder made from the shipped schema, and the closing of the message boxes that the code shows.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 Public Module Ambiente
-    Public ReadOnly Pasta As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Pasta As String = App_Path()
     Public Mensagens As New List(Of String)
     Private WithEvents Relogio As New Timer With {.Interval = 100}
 

@@ -36,7 +36,7 @@ Module CaixaModulo
     Public FuncaoSAT As Interfaces.IFuncoesSAT
 
     Function App_Path() As String
-        Return AppDomain.CurrentDomain.BaseDirectory
+        Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & IO.Path.DirectorySeparatorChar
     End Function
 
     Function Fu_le_Meuini(ByVal VL_Sec As String, ByVal VL_Key As String, ByVal VL_Size As Integer) As String

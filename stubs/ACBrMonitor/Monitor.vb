@@ -17,7 +17,7 @@ Module Monitor
         ' Under Mono, "mono ACBrMonitor.exe" is named after the runtime, while the till looks for a process
         ' "ACBrMonitor": the runtime starts this program again from a copy of itself named so.
         Dim eu As Process = Process.GetCurrentProcess()
-        If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not Process.GetProcessesByName("ACBrMonitor").Any(Function(x) x.Id = eu.Id) Then
+        If Path.GetFileNameWithoutExtension(eu.MainModule.FileName) <> "ACBrMonitor" Then
             Dim copia As String = Path.Combine(Pasta, "ACBrMonitor")
             If Not File.Exists(copia) Then File.Copy(eu.MainModule.FileName, copia)
             Process.Start(copia, """" & Path.Combine(Pasta, "ACBrMonitor.exe") & """")
@@ -71,6 +71,8 @@ Module Monitor
                     "ESTADO_OPERACAO=0" & vbCrLf & "DTVALIDADE=" & LerIni("SAT", "ValidadeCertificado")
             Case "SAT.CRIARENVIARCFE" : Return CriarCFe(arq)
             Case "NFE.CRIARNFE" : Return CriarNFe(arq)
+            Case "SAT.IMPRIMIREXTRATOVENDA", "NFE.ASSINARNFE", "NFE.VALIDARNFE", "NFE.ENVIARNFE", "NFE.IMPRIMIRDANFE", "NFE.IMPRIMIRDANFEPDF"
+            Case Else : Return "ERRO: Comando não reconhecido: " & linha
         End Select
         If Not File.Exists(arq) Then Return "ERRO: Arquivo não encontrado: " & args(0)
         Dim doc As XDocument = XDocument.Load(arq)
@@ -98,7 +100,6 @@ Module Monitor
                 GravarPdf(pdf, Danfe(doc, "DANFE NFC-e"))
                 Return "OK: Arquivo criado em: " & pdf
         End Select
-        Return "ERRO: Comando não reconhecido: " & linha
     End Function
 
     ' CF-e from the sat.ini the till wrote; key = cUF, yyMM, CNPJ, 59, SAT serial, nCFe, cNF, check digit.
