@@ -21,7 +21,7 @@ Partial Public Class Caixa
             End If
         End If
 
-        Me.UltimoBotão = "BAIXASDOS"
+        Me.UltimoBotão = "BAIXADOS"
         If BaixaEstoqueCaixa = "S" Then
             Baixados()
 
