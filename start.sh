@@ -16,7 +16,8 @@ for b in Empresa Loja SAT NFe01; do
   [ -f "$D/$b.mdb" ] || sqlite3 "$D/$b.mdb" < "src/Schema/$b.sql"
 done
 sqlite3 "$D/Empresa.mdb" "update empresa set bancodedados = '$W\\Loja.mdb' where bancodedados = 'Loja.mdb'"
-[ -f "$D/estoque.ini" ] || printf '[caixa]\r\nPathAcBrNfeMonitor=%s\\ACBrMonitor\r\n[NotaFiscal]\r\nPathAcBrNfeMonitor=%s\\ACBrMonitor\r\n' "$W" "$W" > "$D/estoque.ini"
+# the monitor folder with forward slashes: Mono's Shell doesn't map a path made only of backslashes
+[ -f "$D/estoque.ini" ] || printf '[caixa]\r\nPathAcBrNfeMonitor=%s/ACBrMonitor\r\n[NotaFiscal]\r\nPathAcBrNfeMonitor=%s/ACBrMonitor\r\n' "$D" "$D" > "$D/estoque.ini"
 export LANG=pt_BR.UTF-8 MONO_IOMAP=all
 dotnet build stubs/smtp/smtp.vbproj -nologo -v q -o "$D/smtp" >/dev/null
 grep -q smtplw.com.br /etc/hosts || echo "127.0.0.1 smtplw.com.br" >> /etc/hosts

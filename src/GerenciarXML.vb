@@ -95,7 +95,7 @@ Public Class GerenciarXML
             contadorNotas = contadorNotas + 1
             ' Moves the current cell down so the row being checked stays in view while the loop
             ' runs.
-            DataGridView1.CurrentCell = DataGridView1.Rows(i.index + 1).Cells(1)
+            If Not DataGridView1.Rows(i.index + 1).IsNewRow Then DataGridView1.CurrentCell = DataGridView1.Rows(i.index + 1).Cells(1)
         Next
 
         Cursor = Cursors.Default
@@ -589,7 +589,7 @@ Public Class GerenciarXML
                 End If
             End If
             ' Guards the last row so moving the current cell stays in range.
-            If i.index + 1 < DataGridView1.RowCount Then DataGridView1.CurrentCell = DataGridView1.Rows(i.index + 1).Cells(1)
+            If i.index + 1 < DataGridView1.RowCount AndAlso Not DataGridView1.Rows(i.index + 1).IsNewRow Then DataGridView1.CurrentCell = DataGridView1.Rows(i.index + 1).Cells(1)
         Next
         Cursor = Cursors.Default
         Label2.Text = "Foram verificados " & contadorNotas & " notas."

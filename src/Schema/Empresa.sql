@@ -8,5 +8,5 @@ CREATE TABLE empresa (
   Identificadores TEXT
 );
 -- BancoDeDados is rewritten to the absolute path of Loja.mdb by the start script.
-INSERT INTO empresa (código, Empresa, Fantasia, Regime, BancoDeDados, TipoBcoDados, Identificadores)
-VALUES (1, 'LOJA', 'LOJA', '1', 'Loja.mdb', 'ACCESS', '');
+INSERT INTO empresa (código, Empresa, Fantasia, cgc, Estado, IBGE, Regime, BancoDeDados, TipoBcoDados, Identificadores)
+VALUES (1, 'LOJA', 'LOJA', '11.222.333/0001-81', 'SP', '3550308', '1', 'Loja.mdb', 'ACCESS', '');

@@ -18,6 +18,10 @@ CREATE TABLE formapagto (
   código INTEGER PRIMARY KEY, DescriçãoPagto TEXT, Tipo TEXT, InsereRecebimento BIT,
   ReceberPago BIT, Documento INTEGER, valor MONEY
 );
+-- The standard methods, named as frmFormasPagtoDireto lists them (TelaRecebimento lists these rows).
+INSERT INTO formapagto (código, DescriçãoPagto, Tipo) VALUES (1, 'DINHEIRO', 'DIN'), (2, 'CARTÃO DÉBITO', 'CTD'),
+  (3, 'CARTÃO CRÉDITO', 'CTC'), (4, 'CHEQUE', 'CHE'), (5, 'PIX', 'PIX'), (6, 'DEPOSITO', 'DEP'),
+  (7, 'TRANSFERÊNCIA', 'TRF'), (8, 'OUTROS', 'OUTROS');
 
 -- Order header; its item lines are in itenspedido.
 CREATE TABLE pedidos (
@@ -60,6 +64,10 @@ CREATE TABLE endereços (
 );
 
 CREATE TABLE estados (sigla TEXT PRIMARY KEY, Icms MONEY, AliqInterna MONEY, FCP MONEY);
+-- The 27 UFs, so NFC-e export finds the invoice's state (rates are filled in by the shop).
+INSERT INTO estados (sigla) VALUES ('AC'), ('AL'), ('AM'), ('AP'), ('BA'), ('CE'), ('DF'), ('ES'), ('GO'),
+  ('MA'), ('MG'), ('MS'), ('MT'), ('PA'), ('PB'), ('PE'), ('PI'), ('PR'), ('RJ'), ('RN'), ('RO'), ('RR'),
+  ('RS'), ('SC'), ('SE'), ('SP'), ('TO');
 
 -- Invoices; modelo "65" is NFC-e.
 CREATE TABLE fatura (

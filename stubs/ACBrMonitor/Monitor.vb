@@ -94,7 +94,7 @@ Module Monitor
                 Directory.CreateDirectory(Path.GetDirectoryName(txt))
                 File.WriteAllLines(txt, Danfe(doc, "DANFE NFC-e"))
                 Return "OK: DANFE impresso em " & txt
-            Case "NFE.IMPRIMIRDANFEPDF"
+            Case Else ' NFE.IMPRIMIRDANFEPDF
                 Dim pdf As String = Path.Combine(Pasta, "Autorizadas", "PDF", Path.GetFileNameWithoutExtension(arq) & ".pdf")
                 Directory.CreateDirectory(Path.GetDirectoryName(pdf))
                 GravarPdf(pdf, Danfe(doc, "DANFE NFC-e"))
