@@ -74,11 +74,11 @@ CREATE TABLE fatura (
   número TEXT, modelo TEXT, natureza TEXT, tipo TEXT, emissão DATETIME, saída DATETIME,
   cliente INTEGER, pedido TEXT, seupedido TEXT, cidade TEXT, estado TEXT, cpf TEXT, obs TEXT,
   flag TEXT, chave TEXT, recibo TEXT, protocolo TEXT, motivo TEXT, status TEXT,
-  qtevolume MONEY, pesobruto MONEY, totalnota MONEY, totalprodutos MONEY, desconto MONEY,
-  despesa MONEY, frete MONEY, baseicms MONEY, valoricms MONEY, basesubst MONEY,
-  icmsubst MONEY, valoripi MONEY, vIPIDevolvido MONEY, vFCPST MONEY, vFCPSTRet MONEY,
-  vFCPUFDest MONEY, vICMSUFDest MONEY, vICMSUFRemet MONEY, vTotTrib MONEY, IBS_vIBS MONEY,
-  CBSTot_vCBS MONEY, IBSCBS_vBCIBSCBS MONEY
+  qtevolume MONEY DEFAULT 0, pesobruto MONEY DEFAULT 0, totalnota MONEY DEFAULT 0, totalprodutos MONEY DEFAULT 0, desconto MONEY DEFAULT 0,
+  despesa MONEY DEFAULT 0, frete MONEY DEFAULT 0, baseicms MONEY DEFAULT 0, valoricms MONEY DEFAULT 0, basesubst MONEY DEFAULT 0,
+  icmsubst MONEY DEFAULT 0, valoripi MONEY DEFAULT 0, vIPIDevolvido MONEY DEFAULT 0, vFCPST MONEY DEFAULT 0, vFCPSTRet MONEY DEFAULT 0,
+  vFCPUFDest MONEY DEFAULT 0, vICMSUFDest MONEY DEFAULT 0, vICMSUFRemet MONEY DEFAULT 0, vTotTrib MONEY DEFAULT 0, IBS_vIBS MONEY DEFAULT 0,
+  CBSTot_vCBS MONEY DEFAULT 0, IBSCBS_vBCIBSCBS MONEY DEFAULT 0
 );
 
 CREATE TABLE itensnota (
