@@ -4,7 +4,18 @@ End Module
 
 Public Class ImpManual
     ' Emissão do CF-e sem a verificação do ACBr: com SAT ativo segue a mesma emissão do Caixa.
+    Private Dentro As Boolean
     Sub Verifica_Metodo_Impressao_CFe()
+        ' From F11 the current row's order is not loaded yet: the SAT button loads, checks and issues it.
+        If Not Dentro Then
+            Dentro = True
+            Try
+                My.Forms.Caixa.cmdCFe.PerformClick()
+            Finally
+                Dentro = False
+            End Try
+            Exit Sub
+        End If
         If Trim(mVariaveisConfig.SATEcfAtivo).ToUpper <> "S" Then
             MsgBox("Nenhum método de emissão de CF-e ativo. Verifique a configuração do SAT.", MsgBoxStyle.Information)
             Exit Sub

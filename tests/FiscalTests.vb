@@ -1,0 +1,159 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+' Issues 8 (SAT CF-e) and 9 (NFC-e): emission through the fiscal monitor stand-in, refusals.
+Public Class FiscalTests
+    Private ReadOnly Hoje As String = Today.ToString("yyyy-MM-dd")
+    Private ReadOnly Mon As String = Pasta & "mon"
+    Private ReadOnly Forms As Global.Caixa.My.MyProject.MyForms = Global.Caixa.My.MyProject.Forms
+
+    ' Fresh data, the stand-in running in its own folder, and the main form started as the program does.
+    Private Function Iniciar(ini As String, sat As String, sql As String) As Global.Caixa.Caixa
+        For Each d In {Mon, Pasta & "SAT", Pasta & "NFC-e"}
+            If Directory.Exists(d) Then Directory.Delete(d, True)
+        Next
+        Directory.CreateDirectory(Mon)
+        For Each f In {"ACBrMonitor.exe", "ACBrMonitor.ini"}
+            File.Copy(Pasta & f, Path.Combine(Mon, f))
+        Next
+        Process.Start(New ProcessStartInfo("mono", """" & Mon & "/ACBrMonitor.exe""") With {.UseShellExecute = False, .WorkingDirectory = Mon}).WaitForExit()
+        PrepararDados("[caixa]" & vbLf & "PathAcBrNfeMonitor=" & Mon & vbLf & "VerificarACBR=S" & vbLf & ini & vbLf & "[SAT]" & vbLf & "DataEnvioXML=" & Today.ToString("dd/MM/yyyy") & vbLf & sat)
+        Executar(Path.Combine(Pasta, "Loja.mdb"), "insert into clientes (codigocliente, razaosocial, CgcCpf) values (5, 'JOAO', '123.456.789-09');" &
+                 "insert into produtos (estoque_codigo, estoque_descrição, estoque_unidade, estoque_CodBarras, NCM, cest, SitTributária, tributo) values ('P1', 'CANETA', 'UN', '', '96081000', '', '0102', 0), ('P2', 'LAPIS', 'UN', '', '', '', '0102', 0);" &
+                 $"insert into pedidos (número, data, cliente, valor, desconto, obs, status) values (10, '{Hoje}', 5, 30, 0, '', '1');" & sql)
+        Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms, sitTributariaNfe, tipoPis, tipoCofins) values ('SAT', 'F', '0102', '5102', 1, 'SP', 1, 1, '0102', '07', '07')")
+        mVariaveisConfig.NFCeAtivo = False  ' set only to True by Caixa_Load
+        Forms.Caixa = Nothing
+        Forms.FrmAbertura.Show()
+        Forms.Caixa.Show()
+        Return Forms.Caixa
+    End Function
+
+    Private Sub Parar()
+        File.WriteAllText(Path.Combine(Mon, "ENT.txt"), "NFE.EncerrarMonitor")
+        For i = 1 To 50
+            If File.Exists(Path.Combine(Mon, "SAI.txt")) AndAlso File.ReadAllText(Path.Combine(Mon, "SAI.txt")).Contains("encerrado") Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+    End Sub
+
+    Private Function Quando(Of T As Form)(acao As Action(Of T)) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                               Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                               If f Is Nothing Then Return
+                               tm.Stop()
+                               acao(f)
+                           End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    Private Function Sel(banco As String, sql As String) As String
+        Return Convert.ToString(Consultar(banco, sql))
+    End Function
+
+    Private Sub Tecla(caixa As Global.Caixa.Caixa, tecla As Keys)
+        caixa.GetType().GetMethod("Caixa_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(caixa, {caixa, New KeyEventArgs(tecla)})
+    End Sub
+
+    Private Const SAT = "Ativo=S" & vbLf & "SerialSAT=900004019"
+
+    <Fact>
+    Sub SAT_F11_emite_CFe_registra_copia_imprime_e_lista_em_Emitidos()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar("VerificarStatusOperacional=S", SAT,
+                            "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 1, 'P1', 'CANETA', 2, 15, 0);" &
+                            $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            Assert.All(Mensagens, Sub(m) Assert.StartsWith("Empresa", m))  ' only: no company on the host's command line
+            Mensagens.Clear()
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Empty(Mensagens)
+        Dim xml = Directory.GetFiles(Path.Combine(Mon, "CFe", "vendas", Today.ToString("yyyyMM")), "AD*.xml").Single()
+        Assert.Equal("10 1 1 30", Sel("SAT", "select pedido||' '||flag||' '||nCFe||' '||Valor from PedidosSAT"))
+        Assert.True(File.Exists(Path.Combine(Pasta, "SAT", "Autorizadas", Today.ToString("MM-yyyy"), Path.GetFileName(xml))))
+        Assert.Contains("CANETA", File.ReadAllText(Path.ChangeExtension(xml, ".txt")))
+        Dim emitidos = ""
+        Quando(Of frmSATExplore)(Sub(f)
+                                     emitidos = f.dgvEmitidos.Rows(0).Cells("pedido").Value.ToString
+                                     f.Close()
+                                 End Sub)
+        caixa.cmdSATCFe.PerformClick()
+        Assert.Equal("10", emitidos)
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub SAT_produto_sem_NCM_lista_e_recusa_do_monitor_mostra_motivo()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar("VerificarStatusOperacional=S", SAT, "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 1, 'P1', 'CANETA', 1, 15, 0), (10, 2, 'P2', 'LAPIS', 1, 15, 0);" &
+                            $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 20)")
+            Mensagens.Clear()
+            Tecla(caixa, Keys.F11)
+            Assert.Equal({"Atenção! verificar cadastro dos produtos: " & vbCrLf & "Produto:P2 NCM Inválido. " & vbCrLf}, Mensagens)
+            Mensagens.Clear()
+            Executar(Path.Combine(Pasta, "Loja.mdb"), "update produtos set NCM = '96091000' where estoque_codigo = 'P2'")
+            Tecla(caixa, Keys.F2)  ' reloads the list
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Equal({"Pagamentos (20.00) não cobrem o total do CF-e (30.00)"}, Mensagens)
+        Assert.Equal("0", Sel("SAT", "select count(*) from PedidosSAT"))
+        Assert.Empty(Directory.GetFiles(Path.Combine(Pasta, "SAT", "Autorizadas", Today.ToString("MM-yyyy"))))
+        caixa.Close()
+    End Sub
+
+    Private Const NFCe = "NFCe=S" & vbLf & "[NotaFiscal]" & vbLf & "PathAcBrNfeMonitor="
+    Private Const Item = "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 1, 'P1', 'CANETA', 2, 15, 0);"
+
+    <Fact>
+    Sub NFCe_F11_emite_grava_chave_copia_XML_e_DANFE()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar(NFCe & Mon, "", Item & $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            Assert.Equal({"*** Validade do Certificado: 31/12/2030 ***"}, Mensagens.Where(Function(m) Not m.StartsWith("Empresa")))  ' CNPJ agrees
+            Mensagens.Clear()
+            Quando(Of FrmCPF)(Sub(f)
+                                  f.TxtCPF.Text = "12345678909"
+                                  f.cmdOK.PerformClick()
+                              End Sub)
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Empty(Mensagens)
+        Dim chave = Sel("Loja", "select chave from fatura")
+        Assert.Equal(44, chave.Length)
+        Assert.Equal(chave & "|Autorizado o uso da NF-e|12345678909|1", Sel("Loja", "select trim(chave)||'|'||Motivo||'|'||CPF||'|'||cupom from pedidos where número = 10"))
+        Assert.Equal("100 Autorizado o uso da NF-e", Sel("Loja", "select Status||' '||Motivo from fatura"))
+        Assert.Matches("^1\d{14}$", Sel("Loja", "select Protocolo from fatura"))
+        Assert.True(File.Exists(Path.Combine(Pasta, "NFC-e", "Xml", Today.ToString("MM-yyyy"), chave & "-nfe.xml")))
+        Assert.True(File.Exists(Path.Combine(Pasta, "NFC-e", "PDF", chave & "-nfe.pdf")))
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub NFCe_Esc_no_CPF_nao_emite_e_recusa_mostra_motivo_sem_chave()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar(NFCe & Mon, "", Item & $"update pedidos set valor = 20; insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 20)")
+            Mensagens.Clear()
+            Quando(Of FrmCPF)(Sub(f) f.CancelButton.PerformClick())
+            Tecla(caixa, Keys.F11)
+            Assert.Equal("0", Sel("Loja", "select count(*) from fatura"))
+            Quando(Of FrmCPF)(Sub(f) f.cmdOK.PerformClick())
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Equal({"Pagamentos (20.00) não cobrem o total da NFC-e (30.00)"}, Mensagens)
+        Assert.Equal("|Pagamentos (20.00) não cobrem o total da NFC-e (30", Sel("Loja", "select ifnull(chave, '')||'|'||Motivo from pedidos where número = 10"))
+        caixa.Close()
+    End Sub
+End Class
