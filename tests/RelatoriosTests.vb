@@ -1,34 +1,154 @@
 Imports System.Reflection
 Imports System.Windows.Forms
 
+' Issue 10 (till reports and the non-fiscal copy) and issue 11 (till settings), through Caixa's buttons.
 Public Class RelatoriosTests
+    Implements IDisposable
+    Private ReadOnly Loja As String = Path.Combine(Pasta, "Loja.mdb")
+
+    ' Till of a day with opening balance, sales of orders 1 (DINHEIRO) and 2 (CARTAO), a SANGRIA and an OUTROS.
+    Private Function AbrirCaixa(ini As String, Optional empresa As String = "LOJA") As Global.Caixa.Caixa
+        PrepararDados(ini.Replace("|", vbLf))
+        Executar(Path.Combine(Pasta, "Empresa.mdb"), "update empresa set Empresa = '" & empresa & "'")
+        Dim d = Format(Today, "yyyy-MM-dd")
+        Executar(Loja, "insert into caixa (lançamento, Data, Recebimento, Documento, Valor) values " &
+            $"(1,'{d}','Saldo Inicial',0,100),(2,'{d}','DINHEIRO',1,150),(3,'{d}','CARTAO',2,80),(4,'{d}','SANGRIA',0,30),(5,'{d}','OUTROS',0,20);" &
+            $"insert into pedidos (número, data, valor, status) values (1,'{d}',150,'1'),(2,'{d}',80,'1');" &
+            "insert into itenspedido values (1,1,'001','CANETA',2,50,0),(1,2,'002','CADERNO',1,50,0),(2,1,'003','LAPIS',4,20,0)")
+        If Directory.Exists(Pasta & "impressoes") Then Directory.Delete(Pasta & "impressoes", True)
+        Directory.CreateDirectory(Pasta & "impressoes")
+        Dim F = Global.Caixa.My.MyProject.Forms
+        F.Caixa = Nothing
+        F.FrmAbertura.Show()
+        F.Caixa.Show()
+        Return F.Caixa
+    End Function
+
+    Private Function Impresso(nome As String) As String
+        Dim arquivos = Directory.GetFiles(Pasta & "impressoes", nome & "*.txt", SearchOption.AllDirectories)
+        Return If(arquivos.Length = 1, File.ReadAllText(arquivos(0)), Nothing)
+    End Function
+
+    ' Each step acts, in order, on the next open form of its type (the Ambiente timer held while a message box is
+    ' to be answered here); with no step left, open dialogs are closed.
+    Private WithEvents Vigia As New Timer With {.Interval = 50}
+    Private ReadOnly Passos As New Queue(Of Tuple(Of String, Action(Of Form)))
+    Private ReadOnly Relogio As Timer = GetType(Ambiente).GetField("_Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+
+    Private Sub Quando(tipo As String, acao As Action(Of Form))
+        Passos.Enqueue(Tuple.Create(tipo, acao))
+        Relogio.Enabled = Passos.Peek.Item1 <> "MessageBoxForm"
+        Vigia.Start()
+    End Sub
+
+    Private Sub Vigia_Tick(sender As Object, e As EventArgs) Handles Vigia.Tick
+        If Passos.Count = 0 Then
+            For Each m In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.GetType.Name <> "MessageBoxForm").ToList
+                m.Close()
+            Next
+            Return
+        End If
+        Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType.Name = Passos.Peek.Item1)
+        If f Is Nothing Then Return
+        f.BeginInvoke(Passos.Dequeue.Item2, f)
+        Relogio.Enabled = Passos.Count = 0 OrElse Passos.Peek.Item1 <> "MessageBoxForm"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Vigia.Stop() : Passos.Clear() : Relogio.Start()
+        Global.Caixa.My.MyProject.Forms.Caixa = Nothing
+    End Sub
+
+    ' LOJAMODELO, answer No: the summary (after its print dialog); only the right to query (idfuncao 59) lets it.
     <Fact>
-    Sub Experimento()
-        PrepararDados()
-        Dim t As New Timer With {.Interval = 30}
-        Dim log As New List(Of String)
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   log.Add(f.GetType.FullName & "|" & f.Text & "|" & String.Join(",", f.Controls.Cast(Of Control).Select(Function(c) c.GetType.Name & ":" & c.Text)))
-                               Next
-                           End Sub
-        t.Start()
-        Dim r = MsgBox("Pergunta?", vbQuestion + vbYesNo)
-        log.Add("R=" & r.ToString)
-        Dim pd As New PrintDialog With {.UseEXDialog = True}
-        Dim fechar As New Timer With {.Interval = 500}
-        AddHandler fechar.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                        If f.GetType.Name <> "MessageBoxForm" Then log.Add("closing " & f.GetType.FullName) : f.Close()
-                                    Next
-                                End Sub
-        fechar.Start()
-        Try
-            log.Add("PD=" & pd.ShowDialog().ToString)
-        Catch ex As Exception
-            log.Add("EX " & ex.ToString)
-        End Try
-        t.Stop() : fechar.Stop()
-        File.WriteAllLines("/tmp/trel/exp.txt", log.Distinct)
+    Sub Relatorios_resumo_de_LOJAMODELO_e_permissao()
+        Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S", "LOJAMODELO CENTRO")
+        CodigoDoUsuario = "7"
+        Quando("DialogForm", Sub(f) f.Close())
+        caixa.cmdRelatorios.PerformClick()
+        Assert.Contains("Usuário Sem Permissão.", Mensagens)
+        Assert.Null(Impresso(""))
+
+        Executar(Loja, "insert into permissao values (7, 59, 0, 0, 1)")
+        caixa.cmdRelatorios.PerformClick()
+        Dim t = Impresso("Caixa-LOJA-" & Format(Today, "dd-MM-yyyy"))
+        Assert.Matches("DINHEIRO +150,00\s+CARTAO +80,00\s+vendas +: +230,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa +: +330,00", t)
+        Assert.DoesNotMatch("SANGRIA|OUTROS", t)
+    End Sub
+
+    ' Other company, answer Yes: the analytic closing with every entry and the totals, on the printer of [pedido]
+    ' impressorapadrao, the default printer put back after; a day without entries says so.
+    <Fact>
+    Sub Relatorios_fechamento_analitico()
+        Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S|[pedido]|impressorapadrao=TERMICA")
+        CodigoDoUsuario = "999"
+        Dim padrao = GetDefaultPrinter()
+        Quando("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes)
+        caixa.cmdRelatorios.PerformClick()
+        Assert.True(Directory.Exists(Pasta & "impressoes/TERMICA"))
+        Assert.Equal(padrao, GetDefaultPrinter())
+        Dim t = Impresso("Analitico-LOJA-" & Format(Today, "dd-MM-yyyy"))
+        Assert.Matches("1 Saldo Inicial +100,00\s+2 DINHEIRO +150,00\s+3 CARTAO +80,00\s+4 SANGRIA +30,00\s+5 OUTROS +20,00\s+-+\s+" &
+                       "CARTAO +80,00\s+DINHEIRO +150,00\s+Vendas +: +230,00\s+Outros +: +20,00\s+Sangria +: +30,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa : +330,00", t)
+
+        Executar(Loja, "delete from caixa")
+        caixa.cmdRelatorios.PerformClick()
+        Assert.Equal("Não existem movimento para a data informada.", Mensagens.Last)
+    End Sub
+
+    ' Received orders, current row order 1: "Não Fiscal" prints its copy with the header, items and payments.
+    <Fact>
+    Sub NaoFiscal_imprime_segunda_via_do_pedido_corrente()
+        Dim caixa = AbrirCaixa("[Pedido]|CabPed1=PAPELARIA MODELO")
+        caixa.BtnBaixados.PerformClick()
+        Dim linha = caixa.DataGridView1.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = "1")
+        caixa.DataGridView1.CurrentCell = linha.Cells(0)
+        caixa.cmdSegundaVia.PerformClick()
+        Dim t = Impresso("SegundaVia-1")
+        Assert.StartsWith("PAPELARIA MODELO", t)
+        Assert.Matches("001 CANETA\s+2,00 x 50,00 +100,00\s+002 CADERNO\s+1,00 x 50,00 +50,00\s+-+\s+TOTAL R\$ +150,00\s+DINHEIRO +150,00\s*$", t)
+        Assert.DoesNotMatch("LAPIS|CARTAO", t)
+    End Sub
+
+    ' Settings: a wrong password is refused and cleared; the right one shows estoque.ini, saves the changes to it,
+    ' to mVariaveisConfig and the open till, and shows them again on reopening.
+    <Fact>
+    Sub ConfigCaixa_senha_carrega_grava_e_reabre()
+        Dim caixa = AbrirCaixa("[Caixa]|NFCe=N|TempoAtualizaPedAuto=NaoAtualizar|[Pedido]|CabPed1=PAPELARIA MODELO")
+        Dim vazia = "", lido = "", relido = ""
+        Dim Mostra = Function(c As frmConfigCaixa) c.CheckNFCe.Checked & "|" & c.cboxAtualizaPedidos.Text & "|" & c.txtCab1.Text
+        Dim Entrar = Sub(s As SenhaConfigCaixa, senha As String)
+            s.txtSenha.Text = senha
+            s.cmdOK.PerformClick()
+        End Sub
+        Quando("SenhaConfigCaixa", Sub(f)
+            Entrar(f, "errada")
+            vazia = CType(f, SenhaConfigCaixa).txtSenha.Text
+            Entrar(f, "SenhaNova")
+        End Sub)
+        Quando("frmConfigCaixa", Sub(f)
+            Dim c = CType(f, frmConfigCaixa)
+            lido = Mostra(c)
+            c.CheckNFCe.Checked = True
+            c.cboxAtualizaPedidos.SelectedIndex = 3
+            c.txtCab1.Text = "LOJA NOVA"
+            c.cmdGravar.PerformClick()
+        End Sub)
+        Assert.False(caixa.Timer1.Enabled)
+        caixa.cmdConfigCaixa.PerformClick()
+        Assert.Contains("Senha Inválida!", Mensagens)
+        Assert.Equal("|False|Não Atualizar|PAPELARIA MODELO", vazia & "|" & lido)
+        Assert.Equal("S|300000|LOJA NOVA", Fu_le_Meuini("Caixa", "NFCe", 3) & "|" & Fu_le_Meuini("Caixa", "TempoAtualizaPedAuto", 20) & "|" & Fu_le_Meuini("Pedido", "CabPed1", 100))
+        Assert.Equal("S", mVariaveisConfig.NFCeAtivo)
+        Assert.Equal("300000", TempoDeAtualizacaoDePedidos)
+        Assert.True(caixa.Timer1.Enabled)
+
+        Quando("SenhaConfigCaixa", Sub(f) Entrar(f, "SenhaNova"))
+        Quando("frmConfigCaixa", Sub(f)
+            relido = Mostra(f)
+            f.Close()
+        End Sub)
+        caixa.cmdConfigCaixa.PerformClick()
+        Assert.Equal("True|05 Minutos|LOJA NOVA", relido)
     End Sub
 End Class
