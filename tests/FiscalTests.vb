@@ -16,6 +16,7 @@ Public Class FiscalTests
         For Each f In {"ACBrMonitor.exe", "ACBrMonitor.ini"}
             File.Copy(Pasta & f, Path.Combine(Mon, f))
         Next
+        WritePrivateProfileString("SAT", "PathCFe", "CFe", Path.Combine(Mon, "ACBrMonitor.ini"))  ' a monitor run elsewhere made it absolute
         Process.Start(New ProcessStartInfo("mono", """" & Mon & "/ACBrMonitor.exe""") With {.UseShellExecute = False, .WorkingDirectory = Mon}).WaitForExit()
         PrepararDados("[caixa]" & vbLf & "PathAcBrNfeMonitor=" & Mon & vbLf & "VerificarACBR=S" & vbLf & ini & vbLf & "[SAT]" & vbLf & "DataEnvioXML=" & Today.ToString("dd/MM/yyyy") & vbLf & sat)
         Executar(Path.Combine(Pasta, "Loja.mdb"), "insert into clientes (codigocliente, razaosocial, CgcCpf) values (5, 'JOAO', '123.456.789-09');" &

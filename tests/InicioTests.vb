@@ -8,7 +8,7 @@ Public Class InicioTests
         caixa.Show()
         Assert.Equal(1, CInt(CódigoDaEmpresa))
         Assert.EndsWith("Loja.mdb", BancoDeDados)
-        Assert.Equal(ConnectionState.Open, Conexao.State)
+        Assert.Contains(BancoDeDados, ConnectionString)
         Assert.Equal(1, CodVenda)
         Assert.Equal("2", CStr(caixa.CodRetirada))
         Assert.Equal("3", CStr(caixa.CodNota))

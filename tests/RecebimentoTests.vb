@@ -128,9 +128,6 @@ Public Class RecebimentoTests
             "insert into produtos (estoque_codigo, NCM, SitTributária) values ('P1', '12345678', '102')")
         Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms) values ('SAT', 'F', '102', '5102', 1, 'SP', 1, 1)")
         WritePrivateProfileString("Caixa", "NFCe", "S", ArquivoIni)
-        ' xunit runs a shadow copy of Caixa.exe, away from the libuser32.so built beside it.
-        Dim sombra = Path.GetDirectoryName(GetType(Global.Caixa.Caixa).Assembly.Location)
-        If Path.GetFullPath(Pasta).TrimEnd("/"c) <> sombra Then File.Copy(Path.Combine(Pasta, "libuser32.so"), Path.Combine(sombra, "libuser32.so"), True)
         Quando(Of frmFormasPagtoDireto)(Sub(f) Tecla(f, "dgvFormasPagto_Direto_KeyDown", Keys.Enter))
         Quando(Of FrmCPF)(Sub(f) f.cmdCancelar.PerformClick())
         caixa.cmdCFe.PerformClick()
