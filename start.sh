@@ -22,7 +22,7 @@ export LANG=pt_BR.UTF-8 MONO_IOMAP=all
 dotnet build stubs/smtp/smtp.vbproj -nologo -v q -o "$D/smtp" >/dev/null
 grep -q smtplw.com.br /etc/hosts || echo "127.0.0.1 smtplw.com.br" >> /etc/hosts
 pgrep -f "$D/smtp/smtp.exe" >/dev/null || (cd "$D/smtp" && mono "$D/smtp/smtp.exe" "$D/emails" >/dev/null 2>&1 &)
-for i in $(seq 40); do [ -f "$D/smtp/smtp.crt" ] && break; sleep 0.5; done
-cert-sync --user "$D/smtp/smtp.crt" >/dev/null
+for i in $(seq 40); do [ -f ~/.config/smtp-caixa/smtp.pfx ] && break; sleep 0.5; done
+cert-sync --user ~/.config/smtp-caixa/smtp.crt >/dev/null
 pgrep -f "$D/ACBrMonitor/ACBrMonitor.exe" >/dev/null || (cd "$D/ACBrMonitor" && mono "$D/ACBrMonitor/ACBrMonitor.exe" &)
 cd "$D" && exec mono Caixa.exe "${@:-1}" "${2:-1}"

@@ -10,9 +10,11 @@ Module Smtp
 
     ' Arguments: [folder for the .eml files, default Recebidos beside the program] [port, default 587].
     Sub Main(args As String())
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
-        Dim pasta = If(args.Length > 0, args(0), Path.Combine(dir, "Recebidos")), porta = If(args.Length > 1, CInt(args(1)), 587)
+        Dim pasta = If(args.Length > 0, args(0), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Recebidos")), porta = If(args.Length > 1, CInt(args(1)), 587)
+        ' One certificate per user (~/.config/smtp-caixa), whichever copy of the stand-in runs.
+        Dim dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "smtp-caixa")
         Directory.CreateDirectory(pasta)
+        Directory.CreateDirectory(dir)
         If Not File.Exists(Path.Combine(dir, "smtp.pfx")) Then
             ' First run: a self-signed certificate for the host; smtp.crt is what the machine must trust.
             Openssl("req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=" & Host & " -addext subjectAltName=DNS:" & Host & " -keyout smtp.key -out smtp.crt", dir)
