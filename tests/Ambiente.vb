@@ -7,6 +7,8 @@ Imports Mono.Data.Sqlite
 Public Module Ambiente
     Public ReadOnly Pasta As String = App_Path()
     Public Mensagens As New List(Of String)
+    ' The answer for a box whose text starts with the key (once); any other box is closed.
+    Public Respostas As New Dictionary(Of String, DialogResult)
     Private WithEvents Relogio As New Timer With {.Interval = 100}
 
     ' Lays out Empresa.mdb, Loja.mdb, SAT.mdb and NFe01.mdb from src/Schema and an empty estoque.ini.
@@ -20,6 +22,7 @@ Public Module Ambiente
         File.WriteAllText(Path.Combine(Pasta, "estoque.ini"), ini)
         ArquivoIni = Pasta & "estoque.ini"
         Mensagens.Clear()
+        Respostas.Clear()
         Relogio.Start()
     End Sub
 
@@ -48,8 +51,10 @@ Public Module Ambiente
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType().Name = "MessageBoxForm" Then
                 Dim campo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Mensagens.Add(If(campo?.GetValue(f), f.Text).ToString())
-                f.Close()
+                Dim texto = If(campo?.GetValue(f), f.Text).ToString()
+                Mensagens.Add(texto)
+                Dim r = Respostas.Keys.FirstOrDefault(Function(k) texto.StartsWith(k))
+                If r Is Nothing Then f.Close() Else f.DialogResult = Respostas(r) : Respostas.Remove(r)
             End If
         Next
     End Sub

@@ -7,8 +7,6 @@ Public Class XmlTests
     Private ReadOnly D As String = Pasta.TrimEnd("/"c)
     Private ReadOnly Mes As Date = DateSerial(Year(Today), Month(Today) - 1, 10)
     Private ReadOnly MesPasta As String = Mes.ToString("MM-yyyy")
-    Private WithEvents Respostas As New Timer With {.Interval = 10}
-    Private sim As Boolean
     Private ReadOnly F As Global.Caixa.My.MyProject.MyForms = Global.Caixa.My.MyProject.Forms
 
     Private Function Chave(n As Integer) As String
@@ -34,27 +32,15 @@ Public Class XmlTests
         File.Copy(Path.Combine(D, "compactarpasta.exe"), Path.Combine(D, "compactarpasta.ex"), True)
     End Sub
 
-    ' Starts Caixa as the program does; the month question is answered Yes once when sim (Ambiente's closer, which
-    ' answers Cancel, is paused meanwhile) and the manager it opens is closed once shown.
-    Private Sub IniciarCaixa(Optional gerenciador As Form = Nothing)
+    ' Starts Caixa as the program does (the month question answered Yes once when asked to); the manager it opens
+    ' is closed once shown.
+    Private Sub IniciarCaixa(Optional gerenciador As Form = Nothing, Optional sim As Boolean = False)
         If gerenciador IsNot Nothing Then AddHandler gerenciador.Shown, Sub() gerenciador.BeginInvoke(New Action(AddressOf gerenciador.Close))
-        Dim relogio = CType(GetType(Ambiente).GetField("_Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
-        relogio.Enabled = Not sim
-        Respostas.Enabled = sim
+        If sim Then Respostas("Deseja enviar os XMLS") = DialogResult.Yes
         F.FrmAbertura.Show()
         Dim caixa = F.Caixa
         caixa.Show()
         caixa.Close()
-        Respostas.Stop()
-        relogio.Start()
-    End Sub
-
-    Private Sub Respostas_Tick(sender As Object, e As EventArgs) Handles Respostas.Tick
-        For Each b In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageBoxForm").ToList
-            Dim t = b.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(b).ToString
-            Mensagens.Add(t)
-            If sim AndAlso t.StartsWith("Deseja enviar os XMLS") Then sim = False : b.DialogResult = DialogResult.Yes Else b.Close()
-        Next
     End Sub
 
     ' Waits (20 s at most) until compactarpasta's zip names the file.
@@ -89,11 +75,10 @@ Public Class XmlTests
         Nota(101, "100")
         Nota(102, "100")
         Rodar("mono", """" & D & "/ACBrMonitor.exe""").WaitForExit()
-        sim = True
         F.GerenciarXML = Nothing
         Dim g = F.GerenciarXML
         Try
-            IniciarCaixa(g)
+            IniciarCaixa(g, True)
         Finally
             File.WriteAllText(Path.Combine(D, "ENT.txt"), "NFE.EncerrarMonitor")
         End Try
@@ -113,10 +98,9 @@ Public Class XmlTests
         Dim sat = Path.Combine(D, "SAT", "Autorizadas", MesPasta)
         Directory.CreateDirectory(sat)
         File.WriteAllText(Path.Combine(sat, "AD" & Chave(7) & ".xml"), "<CFe><infCFe Id=""CFe" & Chave(7) & """><ide><dEmi>" & Mes.ToString("yyyyMMdd") & "</dEmi></ide><total><vCFe>12.50</vCFe></total></infCFe></CFe>")
-        sim = True
         F.GerenciarXML_SAT = Nothing
         Dim g = F.GerenciarXML_SAT
-        IniciarCaixa(g)
+        IniciarCaixa(g, True)
         Dim r = g.DataGridView1.Rows(0)
         Assert.Equal({"CFe" & Chave(7), "12.50", "OK"}, {r.Cells("Chave").Value, r.Cells("Valor").Value, r.Cells("XML").Value})
         Assert.True(Esperar(sat & ".zip", "AD" & Chave(7) & ".xml"))
