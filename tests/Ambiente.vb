@@ -23,6 +23,7 @@ Public Module Ambiente
         ArquivoIni = Pasta & "estoque.ini"
         Mensagens.Clear()
         Respostas.Clear()
+        mVariaveisConfig.NFCeAtivo = False  ' a new start of the program begins without it
         Relogio.Start()
     End Sub
 

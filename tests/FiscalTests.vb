@@ -23,7 +23,6 @@ Public Class FiscalTests
                  "insert into produtos (estoque_codigo, estoque_descrição, estoque_unidade, estoque_CodBarras, NCM, cest, SitTributária, tributo) values ('P1', 'CANETA', 'UN', '', '96081000', '', '0102', 0), ('P2', 'LAPIS', 'UN', '', '', '', '0102', 0);" &
                  $"insert into pedidos (número, data, cliente, valor, desconto, obs, status) values (10, '{Hoje}', 5, 30, 0, '', '1');" & sql)
         Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms, sitTributariaNfe, tipoPis, tipoCofins) values ('SAT', 'F', '0102', '5102', 1, 'SP', 1, 1, '0102', '07', '07')")
-        mVariaveisConfig.NFCeAtivo = False  ' set only to True by Caixa_Load
         Forms.Caixa = Nothing
         Forms.FrmAbertura.Show()
         Forms.Caixa.Show()
