@@ -157,7 +157,7 @@ Partial Public Class Caixa
         ' "LogCaixa-11", each followed by the year.
         ArquivoLog = App_Path() & "\log\LogCaixa-" & Month(Today) & Year(Today) & ".dat"
         If Not File.Exists(ArquivoLog) Then
-            File.Create(ArquivoLog)
+            File.Create(ArquivoLog).Close()
         End If
 
         If Trim(Fu_le_Meuini("SAT2", "Ativo", 3)).Trim.ToUpper = "S" Then
