@@ -27,6 +27,19 @@ Public Module Ambiente
         Relogio.Start()
     End Sub
 
+    ' Runs acao once on the form of type T when it shows (a modal dialog the code opens).
+    Function Quando(Of T As Form)(acao As Action(Of T)) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                If f Is Nothing Then Return
+                                tm.Stop()
+                                acao(f)
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
     Sub Executar(arquivo As String, sql As String)
         Using c As New SqliteConnection("Data Source=" & arquivo)
             c.Open()

@@ -137,4 +137,19 @@ Public Class DadosTests
         Assert.True(Ean13("7891000315507"))
         Assert.False(Ean13("7891000315508"))
     End Sub
+    ' Caixa.5: the payment dialog's values are written into caixa with the date as a short date text.
+    <Fact>
+    Sub VerificarRecebimento_grava_data_em_texto_que_o_dia_acha()
+        PrepararDados()
+        Dim caixa = Global.Caixa.My.MyProject.Forms.Caixa
+        Global.Caixa.My.MyProject.Forms.FrmAbertura.Show()
+        caixa.Show()
+        caixa.LabelValorTotal.Text = "12,50"
+        UltimoPedido = "30"
+        Quando(Of frmFormasPagtoDireto)(Sub(f) f.Close())
+        caixa.VerificarRecebimento()
+        Assert.Equal(Iso(Today) & " DINHEIRO 12.5 30", Consultar("Loja", "select data||' '||recebimento||' '||valor||' '||documento from caixa"))
+        Assert.Equal(12.5D, New BLL.Caixa().ConsultarCaixaPorRecebimento(Today.ToString("yyyy/MM/dd")).Single().valor)
+        caixa.Close()
+    End Sub
 End Class

@@ -37,17 +37,6 @@ Public Class FiscalTests
         Next
     End Sub
 
-    Private Function Quando(Of T As Form)(acao As Action(Of T)) As Timer
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                               Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
-                               If f Is Nothing Then Return
-                               tm.Stop()
-                               acao(f)
-                           End Sub
-        tm.Start()
-        Return tm
-    End Function
 
     Private Function Sel(banco As String, sql As String) As String
         Return Convert.ToString(Consultar(banco, sql))

@@ -17,18 +17,6 @@ Public Class RecebimentoTests
         Return Forms.Caixa
     End Function
 
-    ' Runs acao once on the modal form of type T when it shows.
-    Private Function Quando(Of T As Form)(acao As Action(Of T)) As Timer
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-            Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
-            If f Is Nothing Then Return
-            tm.Stop()
-            acao(f)
-        End Sub
-        tm.Start()
-        Return tm
-    End Function
 
     Private Sub Tecla(alvo As Object, metodo As String, tecla As Keys)
         alvo.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(alvo, {alvo, New KeyEventArgs(tecla)})
