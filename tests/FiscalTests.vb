@@ -145,4 +145,19 @@ Public Class FiscalTests
         Assert.Equal("|Pagamentos (20.00) não cobrem o total da NFC-e (30", Sel("Loja", "select ifnull(chave, '')||'|'||Motivo from pedidos where número = 10"))
         caixa.Close()
     End Sub
+    ' F12: the monitor is told to close and is started again through Shell.
+    <Fact>
+    Sub F12_reinicia_o_monitor()
+        Dim caixa = Iniciar("NFCe=S", "Ativo=N", "")  ' NFC-e on: the start sets the monitor's files
+        Dim antes = Process.GetProcessesByName("ACBrMonitor").Select(Function(p) p.Id).ToList()
+        Tecla(caixa, Keys.F12)
+        Threading.Thread.Sleep(2000)
+        Try
+            Assert.Equal("Monitor reiniciado.", Mensagens.Last())
+            Assert.Contains(Process.GetProcessesByName("ACBrMonitor"), Function(p) Not antes.Contains(p.Id))
+        Finally
+            Parar()
+            caixa.Close()
+        End Try
+    End Sub
 End Class

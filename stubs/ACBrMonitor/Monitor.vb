@@ -7,7 +7,8 @@ Imports System.Text
 ' The answer to each line begins with "OK: text" or "ERRO: reason"; after an OK come "Name=value" lines
 ' (Chave, Arquivo, nCFe, Recibo, Protocolo, CStat, XMotivo, DTVALIDADE...). SAI.txt appears whole (renamed).
 Module Monitor
-    ReadOnly Pasta As String = AppDomain.CurrentDomain.BaseDirectory
+    ' The till starts it as "<folder>\ACBrMonitor.exe": the folder comes from the path with its backslashes mapped.
+    ReadOnly Pasta As String = Path.GetDirectoryName(Reflection.Assembly.GetEntryAssembly().Location.Replace("\", "/")) & "/"
     ReadOnly IniMon As String = Path.Combine(Pasta, "ACBrMonitor.ini")
     ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
     ReadOnly Latin As Encoding = Encoding.GetEncoding(28591)
