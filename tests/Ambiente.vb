@@ -40,6 +40,30 @@ Public Module Ambiente
         Return tm
     End Function
 
+    ' A fresh main form started as the program does: the banner, then Caixa.
+    Function NovoCaixa() As Global.Caixa.Caixa
+        Dim F = Global.Caixa.My.MyProject.Forms
+        F.Caixa = Nothing
+        F.FrmAbertura.Show()
+        F.Caixa.Show()
+        Return F.Caixa
+    End Function
+
+    ' Runs a method that alvo keeps private (an event handler, or a control's On... method).
+    Sub Chamar(alvo As Object, metodo As String, ParamArray args() As Object)
+        alvo.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(alvo, args)
+    End Sub
+
+    ' Presses a key in alvo's key handler (the main form's KeyDown unless named).
+    Sub Tecla(alvo As Object, tecla As Keys, Optional metodo As String = "Caixa_KeyDown")
+        Chamar(alvo, metodo, alvo, New KeyEventArgs(tecla))
+    End Sub
+
+    ' Runs a button's Click handler (a hidden button too).
+    Sub Clicar(alvo As Object, botao As String)
+        Chamar(alvo, botao & "_Click", Nothing, EventArgs.Empty)
+    End Sub
+
     Sub Executar(arquivo As String, sql As String)
         Using c As New SqliteConnection("Data Source=" & arquivo)
             c.Open()
@@ -58,6 +82,11 @@ Public Module Ambiente
                 Return cm.ExecuteScalar()
             End Using
         End Using
+    End Function
+
+    ' Consultar's value as text ("" for none).
+    Function Sel(banco As String, sql As String) As String
+        Return Convert.ToString(Consultar(banco, sql))
     End Function
 
     ' Closes every message box that the code under test opens, keeping its text in Mensagens.

@@ -61,12 +61,11 @@ Public Class DadosTests
     Sub AbreCaixa_acha_o_saldo_inicial_de_hoje()
         Abrir()
         Executar(Pasta & "Loja.mdb", "insert into caixa (Data,Recebimento,Valor) values ('" & Iso(Today.AddDays(-1)) & "','Saldo Inicial',10)")
-        Dim clique = GetType(Global.Caixa.Caixa).GetMethod("cmdAbreCaixa_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        clique.Invoke(Frm, {Nothing, EventArgs.Empty})
+        Clicar(Frm, "cmdAbreCaixa")
         Assert.True(Global.Caixa.My.MyProject.Forms.frmAberturaCaixa.Visible)
         Global.Caixa.My.MyProject.Forms.frmAberturaCaixa.Close()
         Lançamentos.LancarCaixa(Today, "Saldo Inicial", "0", 50D, "Abertura de caixa")
-        clique.Invoke(Frm, {Nothing, EventArgs.Empty})
+        Clicar(Frm, "cmdAbreCaixa")
         Application.DoEvents()
         Assert.Contains(Mensagens, Function(m) m.StartsWith("Caixa já aberto") AndAlso m.EndsWith("R$ 50"))
     End Sub
@@ -96,14 +95,7 @@ Public Class DadosTests
             Executar(Pasta & "Loja.mdb", "insert into caixa (Data,Recebimento,Valor) values ('" & Iso(d) & "','DINHEIRO',1);" &
                      "insert into pedidos (data,valor) values ('" & Iso(d) & "',1)")
         Next
-        ' Answers Yes to the confirmation box (Ambiente's timer would close it as Cancel).
-        Dim t As New Timer With {.Interval = 20}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If f.GetType().Name = "MessageBoxForm" AndAlso f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f).ToString().Contains("Confirma") Then t.Stop() : f.DialogResult = DialogResult.Yes
-                               Next
-                           End Sub
-        t.Start()
+        Respostas("Atenção! o sistema irá processar uma limpeza") = DialogResult.Yes  ' the confirmation box
         Frm.Caixa_Load(Frm, EventArgs.Empty)
         Assert.Equal(Iso(corte.AddDays(1)), Consultar("Loja", "select group_concat(data) from caixa"))
         Assert.Equal(Iso(corte.AddDays(1)), Consultar("Loja", "select group_concat(data) from pedidos"))
@@ -141,9 +133,7 @@ Public Class DadosTests
     <Fact>
     Sub VerificarRecebimento_grava_data_em_texto_que_o_dia_acha()
         PrepararDados()
-        Dim caixa = Global.Caixa.My.MyProject.Forms.Caixa
-        Global.Caixa.My.MyProject.Forms.FrmAbertura.Show()
-        caixa.Show()
+        Dim caixa = NovoCaixa()
         caixa.LabelValorTotal.Text = "12,50"
         UltimoPedido = "30"
         Quando(Of frmFormasPagtoDireto)(Sub(f) f.Close())

@@ -1,11 +1,9 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 
 ' Issues 8 (SAT CF-e) and 9 (NFC-e): emission through the fiscal monitor stand-in, refusals.
 Public Class FiscalTests
     Private ReadOnly Hoje As String = Today.ToString("yyyy-MM-dd")
     Private ReadOnly Mon As String = Pasta & "mon"
-    Private ReadOnly Forms As Global.Caixa.My.MyProject.MyForms = Global.Caixa.My.MyProject.Forms
 
     ' Fresh data, the stand-in running in its own folder, and the main form started as the program does.
     Private Function Iniciar(ini As String, sat As String, sql As String) As Global.Caixa.Caixa
@@ -23,10 +21,7 @@ Public Class FiscalTests
                  "insert into produtos (estoque_codigo, estoque_descrição, estoque_unidade, estoque_CodBarras, NCM, cest, SitTributária, tributo) values ('P1', 'CANETA', 'UN', '', '96081000', '', '0102', 0), ('P2', 'LAPIS', 'UN', '', '', '', '0102', 0);" &
                  $"insert into pedidos (número, data, cliente, valor, desconto, obs, status) values (10, '{Hoje}', 5, 30, 0, '', '1');" & sql)
         Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms, sitTributariaNfe, tipoPis, tipoCofins) values ('SAT', 'F', '0102', '5102', 1, 'SP', 1, 1, '0102', '07', '07')")
-        Forms.Caixa = Nothing
-        Forms.FrmAbertura.Show()
-        Forms.Caixa.Show()
-        Return Forms.Caixa
+        Return NovoCaixa()
     End Function
 
     Private Sub Parar()
@@ -35,15 +30,6 @@ Public Class FiscalTests
             If File.Exists(Path.Combine(Mon, "SAI.txt")) AndAlso File.ReadAllText(Path.Combine(Mon, "SAI.txt")).Contains("encerrado") Then Exit For
             Threading.Thread.Sleep(100)
         Next
-    End Sub
-
-
-    Private Function Sel(banco As String, sql As String) As String
-        Return Convert.ToString(Consultar(banco, sql))
-    End Function
-
-    Private Sub Tecla(caixa As Global.Caixa.Caixa, tecla As Keys)
-        caixa.GetType().GetMethod("Caixa_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(caixa, {caixa, New KeyEventArgs(tecla)})
     End Sub
 
     Private Const SAT = "Ativo=S" & vbLf & "SerialSAT=900004019"

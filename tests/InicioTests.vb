@@ -3,9 +3,7 @@ Public Class InicioTests
     <Fact>
     Sub Caixa_Load_carrega_empresa_banco_e_operacoes()
         PrepararDados()
-        Dim caixa = Global.Caixa.My.MyProject.Forms.Caixa
-        Global.Caixa.My.MyProject.Forms.FrmAbertura.Show()
-        caixa.Show()
+        Dim caixa = NovoCaixa()
         Assert.Equal(1, CInt(CódigoDaEmpresa))
         Assert.EndsWith("Loja.mdb", BancoDeDados)
         Assert.Contains(BancoDeDados, ConnectionString)

@@ -1,26 +1,16 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 
 ' Issue 7: receiving (TelaRecebimento, frmFormasPagtoDireto), grouping, opening the till, entries and reversal.
 Public Class RecebimentoTests
     Private ReadOnly Hoje As String = Today.ToString("yyyy-MM-dd")
     Private Const TR = "DataGridViewTelaRecebimento_KeyDown", Saidas = "select group_concat(saídas) from (select saídas from produtos order by estoque_codigo)"
-    Private ReadOnly Forms As Global.Caixa.My.MyProject.MyForms = Global.Caixa.My.MyProject.Forms
 
     ' Fresh data and a fresh main form started as the program does.
     Private Function Iniciar(ini As String, sql As String) As Global.Caixa.Caixa
         PrepararDados(ini)
         If sql <> "" Then Executar(Path.Combine(Pasta, "Loja.mdb"), sql)
-        Forms.Caixa = Nothing
-        Forms.FrmAbertura.Show()
-        Forms.Caixa.Show()
-        Return Forms.Caixa
+        Return NovoCaixa()
     End Function
-
-
-    Private Sub Tecla(alvo As Object, metodo As String, tecla As Keys)
-        alvo.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(alvo, {alvo, New KeyEventArgs(tecla)})
-    End Sub
 
     Private Function Senha(texto As String) As Timer
         Return Quando(Of FrmSenhaMaster)(Sub(f)
@@ -28,10 +18,6 @@ Public Class RecebimentoTests
             f.cmdOK.PerformClick()
             If f.Visible Then f.cmdCancel.PerformClick()
         End Sub)
-    End Function
-
-    Private Function Sel(sql As String) As String
-        Return Convert.ToString(Consultar("Loja", sql))
     End Function
 
     Private Function Pedido(numero As Integer, cliente As Integer, valor As String) As String
@@ -45,15 +31,15 @@ Public Class RecebimentoTests
         Quando(Of TelaRecebimento)(Sub(f)
             f.DataGridViewTelaRecebimento.Rows(0).Cells(1).Value = "10,00"
             f.DataGridViewTelaRecebimento.Rows(4).Cells(1).Value = "20,00"
-            Tecla(f, TR, Keys.Enter)
+            Tecla(f, Keys.Enter, TR)
         End Sub)
-        Tecla(caixa, "Caixa_KeyDown", Keys.F10)
-        Assert.Equal("8 DINHEIRO 10 10 10|9 PIX 20 10 10", Sel($"select group_concat(l, '|') from (select lançamento||' '||recebimento||' '||valor||' '||documento||' '||pedidos as l from caixa where data = '{Hoje}' order by lançamento)"))
-        Assert.Equal("1", Sel("select status from pedidos where número = 10"))
+        Tecla(caixa, Keys.F10)
+        Assert.Equal("8 DINHEIRO 10 10 10|9 PIX 20 10 10", Sel("Loja", $"select group_concat(l, '|') from (select lançamento||' '||recebimento||' '||valor||' '||documento||' '||pedidos as l from caixa where data = '{Hoje}' order by lançamento)"))
+        Assert.Equal("1", Sel("Loja", "select status from pedidos where número = 10"))
         Assert.Equal("1", caixa.DataGridView1.Rows(0).Cells("recebido").Value)
         caixa.BtnReceber.PerformClick()
         Assert.Contains(Mensagens, Function(m) m.Contains("Pedido 10 já foi recebido"))
-        Assert.Equal("3", Sel("select count(*) from caixa"))
+        Assert.Equal("3", Sel("Loja", "select count(*) from caixa"))
         caixa.Close()
     End Sub
 
@@ -62,16 +48,16 @@ Public Class RecebimentoTests
         Dim caixa = Iniciar("", Pedido(10, 1, 30))
         Quando(Of TelaRecebimento)(Sub(f)
             f.DataGridViewTelaRecebimento.Rows(0).Cells(1).Value = "29,00"
-            Tecla(f, TR, Keys.Enter)
-            Tecla(f, TR, Keys.Escape)
+            Tecla(f, Keys.Enter, TR)
+            Tecla(f, Keys.Escape, TR)
         End Sub)
         caixa.BtnReceber.PerformClick()
         Assert.Contains("Verificar pagamento.", Mensagens)
-        Assert.Equal("0", Sel("select count(*) from caixa"))
-        Assert.Equal("0", Sel("select status from pedidos where número = 10"))
-        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, TR, Keys.Enter))
+        Assert.Equal("0", Sel("Loja", "select count(*) from caixa"))
+        Assert.Equal("0", Sel("Loja", "select status from pedidos where número = 10"))
+        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, Keys.Enter, TR))
         caixa.BtnReceber.PerformClick()  ' shown again, it starts over from the total
-        Assert.Equal("DINHEIRO 30", Sel("select group_concat(recebimento||' '||valor) from caixa"))
+        Assert.Equal("DINHEIRO 30", Sel("Loja", "select group_concat(recebimento||' '||valor) from caixa"))
         caixa.Close()
     End Sub
 
@@ -80,14 +66,14 @@ Public Class RecebimentoTests
         Dim caixa = Iniciar("", "insert into clientes (codigocliente, razaosocial) values (5, 'JOAO');" & Pedido(21, 5, 10) & Pedido(22, 5, 15) &
             "insert into itenspedido (número, item, produto, qte) values (21, 1, 'A', 1), (21, 2, 'B', 1), (22, 1, 'C', 1)")
         caixa.DataGridView1.Rows(1).Selected = True
-        Tecla(caixa, "DataGridView1_KeyUp", Keys.F1)  ' totals the selection
-        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, TR, Keys.Enter))
+        Tecla(caixa, Keys.F1, "DataGridView1_KeyUp")  ' totals the selection
+        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, Keys.Enter, TR))
         caixa.BtnReceber.PerformClick()
-        Dim n = Sel("select número from pedidos")
-        Assert.Equal("1", Sel("select count(*) from pedidos"))
-        Assert.Equal("25 2 1", Sel("select valor||' '||desconto||' '||status from pedidos"))
-        Assert.Equal("1,2,3", Sel($"select group_concat(item) from (select item from itenspedido where número = {n} order by item)"))
-        Assert.Equal("DINHEIRO 25", Sel($"select recebimento||' '||valor from caixa where documento = {n} and pedidos = {n}"))
+        Dim n = Sel("Loja", "select número from pedidos")
+        Assert.Equal("1", Sel("Loja", "select count(*) from pedidos"))
+        Assert.Equal("25 2 1", Sel("Loja", "select valor||' '||desconto||' '||status from pedidos"))
+        Assert.Equal("1,2,3", Sel("Loja", $"select group_concat(item) from (select item from itenspedido where número = {n} order by item)"))
+        Assert.Equal("DINHEIRO 25", Sel("Loja", $"select recebimento||' '||valor from caixa where documento = {n} and pedidos = {n}"))
         caixa.Close()
     End Sub
 
@@ -106,7 +92,7 @@ Public Class RecebimentoTests
         Assert.True(guarda.Enabled)
         guarda.Stop()
         Assert.Contains("Agrupamento de pedidos não permitido.", Mensagens)
-        Assert.Equal("3 0", Sel("select count(*)||' '||(select count(*) from caixa) from pedidos"))
+        Assert.Equal("3 0", Sel("Loja", "select count(*)||' '||(select count(*) from caixa) from pedidos"))
         caixa.Close()
     End Sub
 
@@ -116,10 +102,10 @@ Public Class RecebimentoTests
             "insert into produtos (estoque_codigo, NCM, SitTributária) values ('P1', '12345678', '102')")
         Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms) values ('SAT', 'F', '102', '5102', 1, 'SP', 1, 1)")
         WritePrivateProfileString("Caixa", "NFCe", "S", ArquivoIni)
-        Quando(Of frmFormasPagtoDireto)(Sub(f) Tecla(f, "dgvFormasPagto_Direto_KeyDown", Keys.Enter))
+        Quando(Of frmFormasPagtoDireto)(Sub(f) Tecla(f, Keys.Enter, "dgvFormasPagto_Direto_KeyDown"))
         Quando(Of FrmCPF)(Sub(f) f.cmdCancelar.PerformClick())
         caixa.cmdCFe.PerformClick()
-        Assert.Equal($"DINHEIRO 12.5 30 {Hoje}", Sel("select recebimento||' '||valor||' '||documento||' '||data from caixa"))
+        Assert.Equal($"DINHEIRO 12.5 30 {Hoje}", Sel("Loja", "select recebimento||' '||valor||' '||documento||' '||data from caixa"))
         caixa.Close()
     End Sub
 
@@ -127,16 +113,16 @@ Public Class RecebimentoTests
     Sub Abre_caixa_uma_vez_e_recusa_a_segunda()
         Dim caixa = Iniciar("", "")
         caixa.cmdAbreCaixa.PerformClick()
-        Dim abertura = Forms.frmAberturaCaixa
+        Dim abertura = Global.Caixa.My.MyProject.Forms.frmAberturaCaixa
         abertura.txtValor.Text = "abc"
         abertura.cmdOK.PerformClick()
         Assert.Contains("Valor inválido.", Mensagens)
         abertura.txtValor.Text = "100,00"
         abertura.cmdOK.PerformClick()
-        Assert.Equal("1 100", Sel($"select count(*)||' '||sum(valor) from caixa where recebimento = 'Saldo Inicial' and data = '{Hoje}'"))
+        Assert.Equal("1 100", Sel("Loja", $"select count(*)||' '||sum(valor) from caixa where recebimento = 'Saldo Inicial' and data = '{Hoje}'"))
         caixa.cmdAbreCaixa.PerformClick()
         Assert.Contains(Mensagens, Function(m) m.StartsWith("Caixa já aberto para data de " & Today & " valor R$ 100"))
-        Assert.Equal("1", Sel("select count(*) from caixa"))
+        Assert.Equal("1", Sel("Loja", "select count(*) from caixa"))
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "frmAberturaCaixa")
         caixa.Close()
     End Sub
@@ -159,7 +145,7 @@ Public Class RecebimentoTests
         caixa.btnLançamentos.PerformClick()
         Assert.Equal("1 2", String.Join(" ", linhas))
         Assert.Contains("Informar Recebimento e Valor.", Mensagens)
-        Assert.Equal("SANGRIA 20 0", Sel($"select recebimento||' '||valor||' '||documento from caixa where data = '{dia:yyyy-MM-dd}' and recebimento <> 'Saldo Inicial'"))
+        Assert.Equal("SANGRIA 20 0", Sel("Loja", $"select recebimento||' '||valor||' '||documento from caixa where data = '{dia:yyyy-MM-dd}' and recebimento <> 'Saldo Inicial'"))
         caixa.Close()
     End Sub
 
@@ -168,13 +154,13 @@ Public Class RecebimentoTests
         Dim caixa = Iniciar("[Caixa]" & vbLf & "SenhaMaster=1234", Pedido(40, 1, 8) &
             $"update pedidos set status = '1'; insert into caixa (data, recebimento, documento, pedidos, valor) values ('{Hoje}', 'PIX', 40, 40, 8)")
         Senha("9999")
-        Tecla(caixa, "DataGridView1_KeyDown", Keys.Delete)
+        Tecla(caixa, Keys.Delete, "DataGridView1_KeyDown")
         Assert.Equal("Senha Inválida!|Opção Não Permitida.", String.Join("|", Mensagens.Skip(Mensagens.Count - 2)))
-        Assert.Equal("1 1", Sel("select count(*)||' '||(select status from pedidos) from caixa"))
+        Assert.Equal("1 1", Sel("Loja", "select count(*)||' '||(select status from pedidos) from caixa"))
         Senha("1234")
-        Tecla(caixa, "DataGridView1_KeyDown", Keys.Delete)
+        Tecla(caixa, Keys.Delete, "DataGridView1_KeyDown")
         Assert.Contains("recebimento Excluído.", Mensagens)
-        Assert.Equal("0 0", Sel("select count(*)||' '||(select status from pedidos) from caixa"))
+        Assert.Equal("0 0", Sel("Loja", "select count(*)||' '||(select status from pedidos) from caixa"))
         caixa.Close()
     End Sub
 
@@ -183,13 +169,13 @@ Public Class RecebimentoTests
         Dim caixa = Iniciar("[Caixa]" & vbLf & "BaixarEstoque=S" & vbLf & "SenhaMaster=1", Pedido(50, 1, 5) &
             "insert into itenspedido (número, item, produto, qte) values (50, 1, 'P1', 2), (50, 2, 'P2', 3);" &
             "insert into produtos (estoque_codigo, saídas) values ('P1', 0), ('P2', 1)")
-        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, TR, Keys.Enter))
+        Quando(Of TelaRecebimento)(Sub(f) Tecla(f, Keys.Enter, TR))
         caixa.BtnReceber.PerformClick()
-        Assert.Equal("2,4", Sel(Saidas))
+        Assert.Equal("2,4", Sel("Loja", Saidas))
         Senha("1")
-        Tecla(caixa, "DataGridView1_KeyDown", Keys.Delete)
-        Assert.Equal("0,1", Sel(Saidas))
-        Assert.Equal("0 0", Sel("select count(*)||' '||(select status from pedidos) from caixa"))
+        Tecla(caixa, Keys.Delete, "DataGridView1_KeyDown")
+        Assert.Equal("0,1", Sel("Loja", Saidas))
+        Assert.Equal("0 0", Sel("Loja", "select count(*)||' '||(select status from pedidos) from caixa"))
         caixa.Close()
     End Sub
 End Class

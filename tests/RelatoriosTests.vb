@@ -17,11 +17,7 @@ Public Class RelatoriosTests
             "insert into itenspedido values (1,1,'001','CANETA',2,50,0),(1,2,'002','CADERNO',1,50,0),(2,1,'003','LAPIS',4,20,0)")
         If Directory.Exists(Pasta & "impressoes") Then Directory.Delete(Pasta & "impressoes", True)
         Directory.CreateDirectory(Pasta & "impressoes")
-        Dim F = Global.Caixa.My.MyProject.Forms
-        F.Caixa = Nothing
-        F.FrmAbertura.Show()
-        F.Caixa.Show()
-        Return F.Caixa
+        Return NovoCaixa()
     End Function
 
     Private Function Impresso(nome As String) As String

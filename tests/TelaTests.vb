@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Tela = Caixa.Caixa
 
@@ -23,9 +22,7 @@ Public Class TelaTests
             "insert into itenspedido values (101,1,'P1','CANETA',2,3,0),(101,2,'P2','LAPIS',1,4.5,0),(102,1,'P3','CADERNO',1,20.25,0);" &
             "insert into caixa (Data,Recebimento,Documento,Valor) values (" & Dia(0) & ",'Dinheiro',80,8),(" & Dia(0) & ",'Dinheiro',60,6)")
         baixaNoPedido = False
-        Global.Caixa.My.MyProject.Forms.FrmAbertura.Show()
-        Dim c = Global.Caixa.My.MyProject.Forms.Caixa
-        c.Show()
+        Dim c = NovoCaixa()
         c.DataDoCaixa.Value = Today
         Return c
     End Function
@@ -38,24 +35,13 @@ Public Class TelaTests
         Return String.Join(",", g.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(coluna).Value.ToString))
     End Function
 
-    ' Raises a control's event as WinForms does.
-    Private Shared Sub Evento(alvo As Object, metodo As String, arg As EventArgs)
-        alvo.GetType().GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(alvo, {arg})
-    End Sub
-
     ' Answers the dialog holding the box (LocalizarPedidos, Comanda): types, clicks OK, then Cancel if still open.
-    Private Shared Sub Responder(caixaDeTexto As String, texto As String)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick,
-            Sub()
-                Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Controls.ContainsKey(caixaDeTexto))
-                If f Is Nothing Then Return
-                t.Stop()
-                f.Controls(caixaDeTexto).Text = texto
-                CType(f.Controls("Button1"), Button).PerformClick()
-                If f.Visible Then CType(f.Controls("Button2"), Button).PerformClick()
-            End Sub
-        t.Start()
+    Private Shared Sub Responder(Of T As Form)(caixaDeTexto As String, texto As String)
+        Quando(Of T)(Sub(f)
+                         f.Controls(caixaDeTexto).Text = texto
+                         CType(f.Controls("Button1"), Button).PerformClick()
+                         If f.Visible Then CType(f.Controls("Button2"), Button).PerformClick()
+                     End Sub)
     End Sub
 
     <Fact>
@@ -104,7 +90,7 @@ Public Class TelaTests
         Dim c = Abrir()
         c.BtnDoDia.PerformClick()
         Executar(Loja, Pedido(104, 0))
-        Evento(c, "OnKeyDown", New KeyEventArgs(Keys.F2))
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.F2))
         Assert.Equal("104,102,101", Lista(c.DataGridView1, "número"))
         c.BtnTodos.PerformClick()
         c.BtnAtualizar.PerformClick()
@@ -113,7 +99,7 @@ Public Class TelaTests
         Assert.Equal("DODIA", c.UltimoBotão)
         Assert.Equal("90", Lista(c.DataGridView1, "número"))
         baixaNoPedido = True
-        Evento(c.Timer1, "OnTick", EventArgs.Empty)
+        Chamar(c.Timer1, "OnTick", EventArgs.Empty)
         baixaNoPedido = False
         Assert.Equal("BAIXADOS", c.UltimoBotão)
     End Sub
@@ -126,19 +112,19 @@ Public Class TelaTests
         Assert.Equal("CADERNO", Lista(c.dgvProdutos, "descrição"))
         Assert.Equal("20,25", c.LabelValorTotal.Text)
         g.Focus()
-        Evento(g, "OnKeyDown", New KeyEventArgs(Keys.Down))
-        Evento(g, "OnKeyUp", New KeyEventArgs(Keys.Down))
+        Chamar(g, "OnKeyDown", New KeyEventArgs(Keys.Down))
+        Chamar(g, "OnKeyUp", New KeyEventArgs(Keys.Down))
         Assert.Equal("101", g.CurrentRow.Cells(0).Value.ToString)
         Assert.Equal("CANETA,LAPIS", Lista(c.dgvProdutos, "descrição"))
         Assert.Equal("10,50", c.LabelValorTotal.Text)
         Dim p = g.GetCellDisplayRectangle(0, 0, False).Location + New System.Drawing.Size(3, 3)
-        Evento(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0))
-        Evento(g, "OnCellClick", New DataGridViewCellEventArgs(0, 0))
+        Chamar(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0))
+        Chamar(g, "OnCellClick", New DataGridViewCellEventArgs(0, 0))
         Assert.Equal("102", g.CurrentRow.Cells(0).Value.ToString)
         Assert.Equal("CADERNO", Lista(c.dgvProdutos, "descrição"))
         Assert.Equal("20,25", c.LabelValorTotal.Text)
         g.SelectAll()
-        Evento(g, "OnKeyUp", New KeyEventArgs(Keys.F1))
+        Chamar(g, "OnKeyUp", New KeyEventArgs(Keys.F1))
         Assert.Equal("30,75", c.LabelValorTotal.Text)
     End Sub
 
@@ -146,17 +132,17 @@ Public Class TelaTests
     Sub F3_e_Comanda_tornam_atual_o_pedido_e_avisam_numero_desconhecido()
         Dim c = Abrir()
         c.BtnDoDia.PerformClick()
-        Responder("txtPedido", "101")
-        Evento(c, "OnKeyDown", New KeyEventArgs(Keys.F3))
+        Responder(Of LocalizarPedidos)("txtPedido", "101")
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.F3))
         Assert.Equal("10,50", c.LabelValorTotal.Text)
-        Responder("txtPedido", "999")
-        Evento(c, "OnKeyDown", New KeyEventArgs(Keys.F3))
+        Responder(Of LocalizarPedidos)("txtPedido", "999")
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.F3))
         Assert.Contains("Pedido 999 não localizado.", Mensagens)
-        Responder("txtComanda", "7")
-        Evento(c, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Responder(Of Comanda)("txtComanda", "7")
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal("20,25", c.LabelValorTotal.Text)
-        Responder("txtComanda", "55")
-        Evento(c, "OnKeyDown", New KeyEventArgs(Keys.Escape))
+        Responder(Of Comanda)("txtComanda", "55")
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.Escape))
         Assert.Contains("Comanda 55 não localizada.", Mensagens)
     End Sub
 

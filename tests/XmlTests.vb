@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Text
 Imports System.Windows.Forms
 
@@ -37,10 +36,7 @@ Public Class XmlTests
     Private Sub IniciarCaixa(Optional gerenciador As Form = Nothing, Optional sim As Boolean = False)
         If gerenciador IsNot Nothing Then AddHandler gerenciador.Shown, Sub() gerenciador.BeginInvoke(New Action(AddressOf gerenciador.Close))
         If sim Then Respostas("Deseja enviar os XMLS") = DialogResult.Yes
-        F.FrmAbertura.Show()
-        Dim caixa = F.Caixa
-        caixa.Show()
-        caixa.Close()
+        NovoCaixa().Close()
     End Sub
 
     ' Waits (20 s at most) until compactarpasta's zip names the file.
@@ -58,11 +54,6 @@ Public Class XmlTests
     Private Function Xml(g As GerenciarXML) As String()
         Return g.DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells("XML").Value.ToString).ToArray
     End Function
-
-    ' Runs a button's handler (GerenciarXML keeps Button2 and Button5 hidden).
-    Private Sub Clicar(g As Form, botao As String)
-        g.GetType.GetMethod(botao & "_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {Nothing, EventArgs.Empty})
-    End Sub
 
     Private Function Rodar(prog As String, args As String) As Process
         Return Process.Start(New ProcessStartInfo(prog, args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = D})
@@ -153,7 +144,7 @@ Public Class XmlTests
         Assert.False(File.Exists(pdf))
         ' The XML turns up: checking again writes the list; the unauthorised one still stays out of the month folder.
         File.Copy(Path.Combine(D, "RespostasDanfe", "Autorizadas", Chave(101) & "-nfe.xml"), Path.Combine(D, "RespostasDanfe", "Autorizadas", Chave(103) & "-nfe.xml"))
-        Clicar(g, "Button2")
+        Clicar(g, "Button2")  ' GerenciarXML keeps Button2 and Button5 hidden
         Assert.Equal({"OK", "XML não autorizado", "OK"}, Xml(g))
         Assert.True(File.Exists(pdf))
         Dim mesXml = Path.Combine(D, "NFC-e", "XML", MesPasta)
