@@ -25,6 +25,7 @@ Public Class FiscalTests
     End Function
 
     Private Sub Parar()
+        File.Delete(Path.Combine(Mon, "SAI.txt"))  ' an earlier answer is not the one awaited
         File.WriteAllText(Path.Combine(Mon, "ENT.txt"), "NFE.EncerrarMonitor")
         For i = 1 To 50
             If File.Exists(Path.Combine(Mon, "SAI.txt")) AndAlso File.ReadAllText(Path.Combine(Mon, "SAI.txt")).Contains("encerrado") Then Exit For
