@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 
 ' Issue 10 (till reports and the non-fiscal copy) and issue 11 (till settings), through Caixa's buttons.
@@ -25,15 +24,12 @@ Public Class RelatoriosTests
         Return If(arquivos.Length = 1, File.ReadAllText(arquivos(0)), Nothing)
     End Function
 
-    ' Each step acts, in order, on the next open form of its type (the Ambiente timer held while a message box is
-    ' to be answered here); with no step left, open dialogs are closed.
+    ' Each step acts, in order, on the next open form of its type; with no step left, open dialogs are closed.
     Private WithEvents Vigia As New Timer With {.Interval = 50}
     Private ReadOnly Passos As New Queue(Of Tuple(Of String, Action(Of Form)))
-    Private ReadOnly Relogio As Timer = GetType(Ambiente).GetField("_Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
 
     Private Sub Quando(tipo As String, acao As Action(Of Form))
         Passos.Enqueue(Tuple.Create(tipo, acao))
-        Relogio.Enabled = Passos.Peek.Item1 <> "MessageBoxForm"
         Vigia.Start()
     End Sub
 
@@ -47,11 +43,10 @@ Public Class RelatoriosTests
         Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType.Name = Passos.Peek.Item1)
         If f Is Nothing Then Return
         f.BeginInvoke(Passos.Dequeue.Item2, f)
-        Relogio.Enabled = Passos.Count = 0 OrElse Passos.Peek.Item1 <> "MessageBoxForm"
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Vigia.Stop() : Passos.Clear() : Relogio.Start()
+        Vigia.Stop() : Passos.Clear()
         Global.Caixa.My.MyProject.Forms.Caixa = Nothing
     End Sub
 
@@ -79,7 +74,7 @@ Public Class RelatoriosTests
         Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S|[pedido]|impressorapadrao=TERMICA")
         CodigoDoUsuario = "999"
         Dim padrao = GetDefaultPrinter()
-        Quando("MessageBoxForm", Sub(f) f.DialogResult = DialogResult.Yes)
+        Respostas("Imprimir Analítico") = DialogResult.Yes
         caixa.cmdRelatorios.PerformClick()
         Assert.True(Directory.Exists(Pasta & "impressoes/TERMICA"))
         Assert.Equal(padrao, GetDefaultPrinter())
