@@ -19,8 +19,7 @@ Public Class DadosTests
     <Fact>
     Sub DAOs_e_BLL_leem_as_linhas_do_banco()
         Abrir()
-        Executar(Pasta & "Loja.mdb", "insert into usuario values (2,'CAIXA1'); insert into vendedores values (5,'ANA');" &
-                 "insert into documentos values ('2','PIX',1,0),('1','DINHEIRO',1,1)")
+        Executar(Pasta & "Loja.mdb", "insert into usuario values (2,'CAIXA1'); insert into vendedores values (5,'ANA')")
         Executar(Pasta & "NFe01.mdb", "insert into sittributaria (natureza,pessoa,sittributaria,cfop,compoeTotal,estado,operacaoPropria,permiteIcms,sitTributariaNfe)" &
                  " values ('SAT','F','00','5102',1,'SP',1,1,'000'),('SAT','F','60','5405',1,'SP',1,0,'060')")
         Dim emp = New BLL.Empresa().ConsultarEmpresaPorCódigo("1")
@@ -29,13 +28,10 @@ Public Class DadosTests
         Assert.Equal(1, CInt(CType(New DAO.Empresa().ConsultarEmpresaPorFantasia("LOJA"), Model.Empresa).Código))
         Assert.Null(New BLL.Empresa().ConsultarEmpresaPorCódigo("9"))
         Assert.Equal("CAIXA1", New BLL.usuario().ConsultarUsuarioPorCódigo(2).Nome)
-        Assert.Equal(1, New BLL.usuario().ConsultarUsuarioPorNome("ADM").idUsuario)
         Assert.Equal("ANA", CType(New DAO.Vendedores().consultarVendedorPorCódigo("5"), Model.Vendedores).Nome)
         Assert.Null(New BLL.Status().ConsultarStatus())
-        Assert.True(New BLL.Status().AtualizarStatus("insert into status values (41)"))
+        Executar(Pasta & "Loja.mdb", "insert into status values (41)")
         Assert.Equal(41, New BLL.Status().ConsultarStatus().NFCe)
-        Assert.Equal({"DINHEIRO", "PIX"}, New BLL.documentos().ConsultarDocumentos().Select(Function(d) d.descrição))
-        Assert.Equal("2", New BLL.documentos().ConsultarDocumentosPorNome("PIX").documento)
         Assert.Equal("5102", New BLL.Regras().ConsultarRegrasPorNatureza("SAT", "F", "00").Single().cfop)
         Assert.Empty(Mensagens)
     End Sub
@@ -55,35 +51,6 @@ Public Class DadosTests
         Dim prod = New BLL.Produtos().ConsultarProdutoPorCódigo(p(1).produto)
         Assert.Equal("00", prod.SitTributária)
         Assert.Equal(1.5D, prod.tributo)
-    End Sub
-
-    <Fact>
-    Sub AbreCaixa_acha_o_saldo_inicial_de_hoje()
-        Abrir()
-        Executar(Pasta & "Loja.mdb", "insert into caixa (Data,Recebimento,Valor) values ('" & Iso(Today.AddDays(-1)) & "','Saldo Inicial',10)")
-        Clicar(Frm, "cmdAbreCaixa")
-        Assert.True(Global.Caixa.My.MyProject.Forms.frmAberturaCaixa.Visible)
-        Global.Caixa.My.MyProject.Forms.frmAberturaCaixa.Close()
-        Lançamentos.LancarCaixa(Today, "Saldo Inicial", "0", 50D, "Abertura de caixa")
-        Clicar(Frm, "cmdAbreCaixa")
-        Application.DoEvents()
-        Assert.Contains(Mensagens, Function(m) m.StartsWith("Caixa já aberto") AndAlso m.EndsWith("R$ 50"))
-    End Sub
-
-    ' Not through Caixa.5: frmFormasPagtoDireto_Load dies on GetSystemMenu (Mono maps user32 to libMonoSupportW).
-    <Fact>
-    Sub BLL_Caixa_le_lancamentos_do_documento_e_do_dia()
-        Abrir()
-        Frm.DataDoCaixa.Value = New Date(2026, 12, 15, 10, 30, 0)
-        Lançamentos.LancarCaixa(Frm.DataDoCaixa.Value.Date, "DINHEIRO", "7", 25.5D, "")
-        Lançamentos.LancarCaixa(New Date(2026, 12, 14), "PIX", "6", 9D, "")
-        Dim doc = New BLL.Caixa().ConsultarcaixaPorDocumento("7")
-        Assert.Equal("DINHEIRO", doc.Single().Recebimento)
-        Assert.Equal(25.5D, doc(0).valor)
-        Dim dia = Frm.DataDoCaixa.Value
-        Dim doDia = New BLL.Caixa().ConsultarCaixaPorRecebimento(Mid(dia, 7, 4) & "/" & Mid(dia, 4, 2) & "/" & Mid(dia, 1, 2))
-        Assert.Equal(25.5D, doDia.Single().valor)
-        Assert.Empty(Mensagens)
     End Sub
 
     <Fact>

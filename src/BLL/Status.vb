@@ -6,10 +6,6 @@ Namespace BLL
             Return New DAO.Status().ConsultarStatus()
         End Function
 
-        Public Function AtualizarStatus(ByVal mysql As String) As Boolean
-            Return New DAO.Status().AtualizarStatus(mysql)
-        End Function
-
     End Class
 
 End Namespace
