@@ -382,7 +382,7 @@ Partial Public Class Caixa
                 cmd = New OleDb.OleDbCommand(MySql, Conexao)
                 MyDrCódigo = cmd.ExecuteReader
                 If MyDrCódigo.Read Then
-                    ContadorMovimento = MyDrCódigo.Item("CodigoMax") + 1
+                    ContadorMovimento = If(IsDBNull(MyDrCódigo.Item("CodigoMax")), 1, MyDrCódigo.Item("CodigoMax") + 1)
                 End If
             Catch ex As Exception
                 MsgBox("Erro verificando lançamento(Max) Movimento. " & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly)
@@ -409,7 +409,7 @@ Partial Public Class Caixa
                 cmd = New OleDb.OleDbCommand(MySql, ConexaoSAT)
                 MyDrCódigo = cmd.ExecuteReader
                 If MyDrCódigo.Read Then
-                    contadorSAT = MyDrCódigo.Item("CodigoMax") + 1
+                    contadorSAT = If(IsDBNull(MyDrCódigo.Item("CodigoMax")), 1, MyDrCódigo.Item("CodigoMax") + 1)
                 End If
 
                 ConexaoSAT.Close()

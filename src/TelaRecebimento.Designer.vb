@@ -39,6 +39,7 @@ Partial Class TelaRecebimento
         Me.DataGridViewTelaRecebimento.Location = New System.Drawing.Point(0, 0)
         Me.DataGridViewTelaRecebimento.Name = "DataGridViewTelaRecebimento"
         Me.DataGridViewTelaRecebimento.RowHeadersVisible = False
+        Me.DataGridViewTelaRecebimento.RowTemplate.Height = 30
         Me.DataGridViewTelaRecebimento.Size = New System.Drawing.Size(364, 250)
         Me.DataGridViewTelaRecebimento.TabIndex = 0
         '

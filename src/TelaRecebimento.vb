@@ -86,6 +86,15 @@ Public Class TelaRecebimento
                     cmd.Parameters.AddWithValue("@qte", Caixa.ListaDePedidos(w).qte)
                     cmd.Parameters.AddWithValue("@produto", If(Caixa.ListaDePedidos(w).produto, ""))
                     cmd.ExecuteNonQuery()
+                    ' One movimento row per item (EstornarEstoque deletes them by numdoc).
+                    cmd = New OleDbCommand("insert into movimento (lançamento, data, numdoc, produto, qte) values (?, ?, ?, ?, ?)", Conexao)
+                    cmd.Parameters.AddWithValue("@lançamento", If(CriarLançamentosMovimento, CObj(ContadorMovimento), DBNull.Value))
+                    cmd.Parameters.AddWithValue("@data", Caixa.DataDoCaixa.Value.Date)
+                    cmd.Parameters.AddWithValue("@numdoc", UltimoPedido)
+                    cmd.Parameters.AddWithValue("@produto", If(Caixa.ListaDePedidos(w).produto, ""))
+                    cmd.Parameters.AddWithValue("@qte", Caixa.ListaDePedidos(w).qte)
+                    cmd.ExecuteNonQuery()
+                    If CriarLançamentosMovimento Then ContadorMovimento += 1
                 Next
             End If
             MySql = "update pedidos set status ='1' where número = ?"

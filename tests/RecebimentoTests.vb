@@ -165,17 +165,18 @@ Public Class RecebimentoTests
     End Sub
 
     <Fact>
-    Sub Com_BaixarEstoque_S_receber_baixa_o_estoque_e_o_estorno_devolve()
-        Dim caixa = Iniciar("[Caixa]" & vbLf & "BaixarEstoque=S" & vbLf & "SenhaMaster=1", Pedido(50, 1, 5) &
+    Sub Com_BaixarEstoque_S_receber_baixa_o_estoque_lanca_movimento_e_o_estorno_devolve()
+        Dim caixa = Iniciar("[Caixa]" & vbLf & "BaixarEstoque=S" & vbLf & "AtualizarLancamentoMovimento=S" & vbLf & "SenhaMaster=1", Pedido(50, 1, 5) &
             "insert into itenspedido (número, item, produto, qte) values (50, 1, 'P1', 2), (50, 2, 'P2', 3);" &
-            "insert into produtos (estoque_codigo, saídas) values ('P1', 0), ('P2', 1)")
+            "insert into produtos (estoque_codigo, saídas) values ('P1', 0), ('P2', 1); insert into movimento (lançamento, numdoc) values (4, 9)")
         Quando(Of TelaRecebimento)(Sub(f) Tecla(f, Keys.Enter, TR))
         caixa.BtnReceber.PerformClick()
         Assert.Equal("2,4", Sel("Loja", Saidas))
+        Assert.Equal($"5 {Hoje} P1 2|6 {Hoje} P2 3", Sel("Loja", "select group_concat(l, '|') from (select lançamento||' '||data||' '||produto||' '||qte as l from movimento where numdoc = 50 order by lançamento)"))
         Senha("1")
         Tecla(caixa, Keys.Delete, "DataGridView1_KeyDown")
         Assert.Equal("0,1", Sel("Loja", Saidas))
-        Assert.Equal("0 0", Sel("Loja", "select count(*)||' '||(select status from pedidos) from caixa"))
+        Assert.Equal("0 0 1", Sel("Loja", "select count(*)||' '||(select status from pedidos)||' '||(select count(*) from movimento) from caixa"))
         caixa.Close()
     End Sub
 End Class
