@@ -180,8 +180,8 @@ Partial Public Class Caixa
             End If
 
             If Directory.Exists(Fu_le_Meuini("caixa", "PathAcBrNfeMonitor", 200).Trim) Then
+                Verificar_ACBR()  ' the monitor's paths, which the CF-e needs, with the status check on or off
                 If Fu_le_Meuini("caixa", "VerificarStatusOperacional", 3).Trim.ToUpper = "S" Then
-                    Verificar_ACBR()
                     VerificarSAT.Show()
                     FrmAbertura.txtAbertura.Text = "Verificando equipamento SAT Fiscal..."
                     FrmAbertura.Refresh()

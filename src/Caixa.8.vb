@@ -169,7 +169,7 @@ Partial Public Class Caixa
 
         End If
         'se nao for sat verifica mp05
-        Classe_ImpManual.Verifica_Metodo_Impressao_CFe()
+        Classe_ImpManual.Verifica_Metodo_Impressao_CFe(True)
 
 
     End Sub

@@ -45,11 +45,14 @@ Public Class FiscalTests
             Assert.All(Mensagens, Sub(m) Assert.StartsWith("Empresa", m))  ' only: no company on the host's command line
             Mensagens.Clear()
             Tecla(caixa, Keys.F11)
+            Respostas("Atenção!! já foi emitido Sat Fiscal para o pedido 10") = DialogResult.No
+            Clicar(caixa, "cmdCFe")  ' the order now marked: asks, and No issues nothing
         Finally
             Parar()
         End Try
-        Assert.Empty(Mensagens)
+        Assert.Equal({"Atenção!! já foi emitido Sat Fiscal para o pedido 10, Deseja emitir um novo Cupom ? "}, Mensagens)
         Dim xml = Directory.GetFiles(Path.Combine(Mon, "CFe", "vendas", Today.ToString("yyyyMM")), "AD*.xml").Single()
+        Assert.Equal("1 " & Mid(Path.GetFileNameWithoutExtension(xml), 3), Sel("Loja", "select cupom||' '||chave from pedidos where número = 10"))
         Assert.Equal("10 1 1 30", Sel("SAT", "select pedido||' '||flag||' '||nCFe||' '||Valor from PedidosSAT"))
         Assert.True(File.Exists(Path.Combine(Pasta, "SAT", "Autorizadas", Today.ToString("MM-yyyy"), Path.GetFileName(xml))))
         Assert.Contains("CANETA", File.ReadAllText(Path.ChangeExtension(xml, ".txt")))
@@ -60,6 +63,31 @@ Public Class FiscalTests
                                  End Sub)
         caixa.cmdSATCFe.PerformClick()
         Assert.Equal("10", emitidos)
+        caixa.Close()
+    End Sub
+
+    ' Without the start-up status check and the monitor check, the SAT button issues in one pass.
+    <Fact>
+    Sub SAT_sem_verificacoes_botao_SAT_emite_com_uma_pergunta_de_CPF()
+        Dim caixa As Global.Caixa.Caixa = Nothing, cpf As Timer = Nothing, perguntas = 0
+        Try
+            caixa = Iniciar("VerificarStatusOperacional=N", SAT, Item & $"update clientes set CgcCpf = ''; insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            WritePrivateProfileString("caixa", "VerificarACBR", "N", ArquivoIni)
+            Mensagens.Clear()
+            cpf = Quando(Of frmCpfCnpj)(Sub(f)
+                                           perguntas += 1
+                                           f.txtCpfCnpj.Text = "12345678909"
+                                           f.cmdOK.PerformClick()
+                                           cpf.Start()  ' a second question is answered and counted too
+                                       End Sub)
+            Clicar(caixa, "cmdCFe")
+        Finally
+            cpf?.Stop()
+            Parar()
+        End Try
+        Assert.Empty(Mensagens)
+        Assert.Equal(1, perguntas)
+        Assert.Equal("1", Sel("SAT", "select count(*) from PedidosSAT"))
         caixa.Close()
     End Sub
 

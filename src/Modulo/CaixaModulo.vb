@@ -135,7 +135,8 @@ Err_Fu_le_Meuini:
         Next
     End Sub
 
-    ' Registra em PedidosSAT (SAT.mdb) o CF-e emitido: contador, pedido, flag, nCFe (nCF da chave) e Valor.
+    ' Registra em PedidosSAT (SAT.mdb) o CF-e emitido: contador, pedido, flag, nCFe (nCF da chave) e Valor,
+    ' e marca o pedido como a NFC-e: cupom emitido e a chave do CF-e.
     Sub InserirRegistroSAT(valor As Decimal, pedido As Integer)
         Try
             ConexaoSAT = New OleDbConnection(ConnectionStringSAT)
@@ -153,6 +154,13 @@ Err_Fu_le_Meuini:
             ConexaoSAT.Open()
             cmd.ExecuteNonQuery()
             If CriarLançamentosSAT Then contadorSAT += 1
+            Using cn As New OleDbConnection(ConnectionString)
+                cmd = New OleDbCommand("update pedidos set cupom = '1', chave = ? where número = ?", cn)
+                cmd.Parameters.AddWithValue("?", RetornaNúmero(ws_chave))
+                cmd.Parameters.AddWithValue("?", pedido)
+                cn.Open()
+                cmd.ExecuteNonQuery()
+            End Using
         Catch ex As Exception
             MsgBox("Erro inserindo registro no SAT. " & ex.Message, MsgBoxStyle.Critical)
         Finally

@@ -4,16 +4,11 @@ End Module
 
 Public Class ImpManual
     ' Emissão do CF-e sem a verificação do ACBr: com SAT ativo segue a mesma emissão do Caixa.
-    Private Dentro As Boolean
-    Sub Verifica_Metodo_Impressao_CFe()
+    ' comPedido: called from the SAT button's own flow, with the order loaded and checked.
+    Sub Verifica_Metodo_Impressao_CFe(Optional comPedido As Boolean = False)
         ' From F11 the current row's order is not loaded yet: the SAT button loads, checks and issues it.
-        If Not Dentro Then
-            Dentro = True
-            Try
-                My.Forms.Caixa.cmdCFe.PerformClick()
-            Finally
-                Dentro = False
-            End Try
+        If Not comPedido Then
+            My.Forms.Caixa.cmdCFe.PerformClick()
             Exit Sub
         End If
         If Trim(mVariaveisConfig.SATEcfAtivo).ToUpper <> "S" Then
