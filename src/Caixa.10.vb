@@ -27,8 +27,10 @@ Partial Public Class Caixa
         CarregarPedidos("p.data >= ?", Today.AddDays(-90))
     End Sub
 
-    ' Pedidos com estoque baixado no caixa (status 1).
+    ' Pedidos com estoque baixado no caixa (status 1); sem BaixarEstoque, os do botão Baixados (Baixados2), para que
+    ' F2, Atualizar e o timer mostrem o que o botão mostrou.
     Sub Baixados()
+        If BaixaEstoqueCaixa <> "S" Then Baixados2() : Exit Sub
         CarregarPedidos("p.status = '1' and p.data >= ?", DataBaixados())
     End Sub
 
@@ -37,7 +39,7 @@ Partial Public Class Caixa
         CarregarPedidos("p.número in (select documento from caixa where data >= ?)", DataBaixados())
     End Sub
 
-    ' MostrarMaximoBaixados: 1D, 2D, 3D, 1S, 2S, 1M ou todos.
+    ' MostrarMaximoBaixados: 1D, 2D, 3D, 1S, 2S, 1M ou todos (lido com tamanho 5, volta como "todo").
     Private Function DataBaixados() As Date
         Select Case mVariaveisConfig.MostraBaixados
             Case "2D" : Return Today.AddDays(-2)
@@ -45,7 +47,7 @@ Partial Public Class Caixa
             Case "1S" : Return Today.AddDays(-7)
             Case "2S" : Return Today.AddDays(-14)
             Case "1M" : Return Today.AddMonths(-1)
-            Case "todos" : Return #1/1/1900#
+            Case "todos", "todo" : Return #1/1/1900#
         End Select
         Return Today.AddDays(-1)
     End Function

@@ -85,6 +85,17 @@ Public Class TelaTests
         Assert.Equal("DODIA", c.UltimoBotão)
     End Sub
 
+    ' MostrarMaximoBaixados=todos, read back as "todo": Baixados lists an order received 200 days ago, and F2 the same.
+    <Fact>
+    Sub Baixados_todos_e_F2_pela_data_do_recebimento()
+        Dim c = Abrir("[Caixa]" & vbCrLf & "MostrarMaximoBaixados=todos")
+        Executar(Loja, Pedido(50, -200) & ";insert into caixa (Data,Recebimento,Documento,Valor) values (" & Dia(-200) & ",'Dinheiro',50,1)")
+        c.BtnBaixados.PerformClick()
+        Assert.Equal("80,60,50", Lista(c.DataGridView1, "número"))
+        Chamar(c, "OnKeyDown", New KeyEventArgs(Keys.F2))
+        Assert.Equal("80,60,50", Lista(c.DataGridView1, "número"))
+    End Sub
+
     <Fact>
     Sub F2_BtnAtualizar_Timer_e_data_recarregam_a_lista()
         Dim c = Abrir()
