@@ -2,12 +2,12 @@ Partial Public Class Caixa
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Fechamento do dia de DataDoCaixa em 40 colunas: total por forma de recebimento, depois
-    ''' vendas, outros, sangria, saldo inicial e saldo de caixa (saldo inicial mais vendas, como no
-    ''' resumo).
+    ''' Fechamento detalhado do dia de DataDoCaixa em 40 colunas (empresas LOJAMODELO): cada
+    ''' lançamento, o total por forma de recebimento, depois vendas, outros, sangria, saldo inicial
+    ''' e saldo de caixa (saldo inicial mais vendas, como no resumo).
     ''' </summary>
     Private Sub Caixa_Fechamento_40_Colunas()
-        Caixa_Fechamento(False)
+        Caixa_Fechamento(True)
     End Sub
 
     ''' <summary>
@@ -45,8 +45,9 @@ Partial Public Class Caixa
                 Printer.Print("----------------------------------------")
             End If
 
-            ' Mesmos baldes do resumo: SALDO INICIAL e SANGRIA em qualquer parte do texto, OUTROS o
-            ' texto todo; o resto são vendas, somadas por forma de recebimento.
+            ' Mesmos baldes do resumo: SALDO INICIAL e SANGRIA em qualquer parte do texto; dos demais,
+            ' um valor negativo conta como sangria, OUTROS (o texto todo) entra negado, como
+            ' suprimento, e o resto positivo são vendas, somadas por forma de recebimento.
             Dim SaldoInicial, Sangria, Outros, Vendas As Decimal
             Dim Formas As New SortedDictionary(Of String, Decimal)
             For Each l In Caixax
@@ -54,11 +55,14 @@ Partial Public Class Caixa
                     SaldoInicial += l.valor
                 ElseIf l.Recebimento.ToUpper.Contains("SANGRIA") Then
                     Sangria += l.valor
-                ElseIf l.Recebimento.ToUpper = "OUTROS" Then
-                    Outros += l.valor
                 Else
-                    Formas(l.Recebimento) = If(Formas.ContainsKey(l.Recebimento), Formas(l.Recebimento), 0) + l.valor
-                    Vendas += l.valor
+                    If l.valor < 0 Then Sangria += l.valor
+                    If l.Recebimento.ToUpper = "OUTROS" Then
+                        Outros -= l.valor
+                    ElseIf l.valor > 0 Then
+                        Formas(l.Recebimento) = If(Formas.ContainsKey(l.Recebimento), Formas(l.Recebimento), 0) + l.valor
+                        Vendas += l.valor
+                    End If
                 End If
             Next
             For Each f In Formas

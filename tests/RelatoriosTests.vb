@@ -51,9 +51,11 @@ Public Class RelatoriosTests
     End Sub
 
     ' LOJAMODELO, answer No: the summary (after its print dialog); only the right to query (idfuncao 59) lets it.
+    ' Answer Yes: the detailed closing, with the summary's totals (a negative entry is sangria, OUTROS negated).
     <Fact>
-    Sub Relatorios_resumo_de_LOJAMODELO_e_permissao()
+    Sub Relatorios_resumo_e_fechamento_de_LOJAMODELO_e_permissao()
         Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S", "LOJAMODELO CENTRO")
+        Executar(Loja, $"insert into caixa (lançamento, Data, Recebimento, Documento, Valor) values (6,'{Format(Today, "yyyy-MM-dd")}','DEVOLUCAO',0,-10)")
         CodigoDoUsuario = "7"
         Quando("DialogForm", Sub(f) f.Close())
         caixa.cmdRelatorios.PerformClick()
@@ -63,8 +65,13 @@ Public Class RelatoriosTests
         Executar(Loja, "insert into permissao values (7, 59, 0, 0, 1)")
         caixa.cmdRelatorios.PerformClick()
         Dim t = Impresso("Caixa-LOJA-" & Format(Today, "dd-MM-yyyy"))
-        Assert.Matches("DINHEIRO +150,00\s+CARTAO +80,00\s+vendas +: +230,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa +: +330,00", t)
+        Assert.Matches("DINHEIRO +150,00\s+CARTAO +80,00\s+DEVOLUCAO +-10,00\s+vendas +: +230,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa +: +330,00", t)
         Assert.DoesNotMatch("SANGRIA|OUTROS", t)
+
+        Respostas("Imprimir Analítico") = DialogResult.Yes
+        caixa.cmdRelatorios.PerformClick()
+        Assert.Matches("5 OUTROS +20,00\s+6 DEVOLUCAO +-10,00\s+-+\s+CARTAO +80,00\s+DINHEIRO +150,00\s+Vendas +: +230,00\s+Outros +: +-20,00\s+" &
+                       "Sangria +: +20,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa : +330,00", Impresso("Analitico-LOJA-"))
     End Sub
 
     ' Other company, answer Yes: the analytic closing with every entry and the totals, on the printer of [pedido]
@@ -80,7 +87,7 @@ Public Class RelatoriosTests
         Assert.Equal(padrao, GetDefaultPrinter())
         Dim t = Impresso("Analitico-LOJA-" & Format(Today, "dd-MM-yyyy"))
         Assert.Matches("1 Saldo Inicial +100,00\s+2 DINHEIRO +150,00\s+3 CARTAO +80,00\s+4 SANGRIA +30,00\s+5 OUTROS +20,00\s+-+\s+" &
-                       "CARTAO +80,00\s+DINHEIRO +150,00\s+Vendas +: +230,00\s+Outros +: +20,00\s+Sangria +: +30,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa : +330,00", t)
+                       "CARTAO +80,00\s+DINHEIRO +150,00\s+Vendas +: +230,00\s+Outros +: +-20,00\s+Sangria +: +30,00\s+Saldo Inicial +: +100,00\s+Saldo de caixa : +330,00", t)
 
         Executar(Loja, "delete from caixa")
         caixa.cmdRelatorios.PerformClick()
