@@ -11,7 +11,10 @@ dotnet build src/Caixa.vbproj -nologo -v q -o "$D" >/dev/null
 dotnet build stubs/ACBrMonitor/ACBrMonitor.vbproj -nologo -v q -o "$D/ACBrMonitor" >/dev/null
 dotnet build stubs/compactarpasta/compactarpasta.vbproj -nologo -v q -o "$D/compactarpasta" >/dev/null
 cp "$D/compactarpasta/compactarpasta.exe" "$D/compactarpasta.ex"
-ln -sf Caixa.exe "$D/caixa.exe"   # the title reads the date of caixa.exe; Linux names are case-sensitive
+dotnet build stubs/Relatorios_Caixa/Relatorios_Caixa.vbproj -nologo -v q -o "$D/Relatorios_Caixa" >/dev/null
+cp "$D/Relatorios_Caixa/Relatorios_Caixa.exe" "$D/"
+# the title reads the date of caixa.exe (Linux names are case-sensitive): a hard link keeps Caixa.exe's own time
+ln -f "$D/Caixa.exe" "$D/caixa.exe"
 for b in Empresa Loja SAT NFe01; do
   [ -f "$D/$b.mdb" ] || sqlite3 "$D/$b.mdb" < "src/Schema/$b.sql"
 done
@@ -25,4 +28,4 @@ pgrep -f "$D/smtp/smtp.exe" >/dev/null || (cd "$D/smtp" && mono "$D/smtp/smtp.ex
 for i in $(seq 40); do [ -f ~/.config/smtp-caixa/smtp.pfx ] && break; sleep 0.5; done
 cert-sync --user ~/.config/smtp-caixa/smtp.crt >/dev/null
 pgrep -f "$D/ACBrMonitor/ACBrMonitor.exe" >/dev/null || (cd "$D/ACBrMonitor" && mono "$D/ACBrMonitor/ACBrMonitor.exe" &)
-cd "$D" && exec mono Caixa.exe "${@:-1}" "${2:-1}"
+cd "$D" && exec mono Caixa.exe "${1:-1}" "${2:-1}"
