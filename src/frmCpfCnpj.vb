@@ -14,7 +14,7 @@ Public Class frmCpfCnpj
     End Sub
 
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
-        ImpCpfCnpj = Replace(txtCpfCnpj.Text, ".", "").Replace(",", "").Replace("-", "").Replace("/", "").Trim
+        ImpCpfCnpj = txtCpfCnpj.Text.Replace(".", "").Replace(",", "").Replace("-", "").Replace("/", "").Trim
         Me.Close()
     End Sub
 
