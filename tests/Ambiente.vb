@@ -27,11 +27,11 @@ Public Module Ambiente
         Relogio.Start()
     End Sub
 
-    ' Runs acao once on the form of type T when it shows (a modal dialog the code opens).
-    Function Quando(Of T As Form)(acao As Action(Of T)) As Timer
+    ' Runs acao once on the form of type T (of the type named nome, for one the library keeps internal) when it shows.
+    Function Quando(Of T As Form)(acao As Action(Of T), Optional nome As String = Nothing) As Timer
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
+                                Dim f = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible AndAlso (nome Is Nothing OrElse x.GetType.Name = nome))
                                 If f Is Nothing Then Return
                                 tm.Stop()
                                 acao(f)

@@ -2,7 +2,6 @@ Imports System.Windows.Forms
 
 ' Issue 10 (till reports and the non-fiscal copy) and issue 11 (till settings), through Caixa's buttons.
 Public Class RelatoriosTests
-    Implements IDisposable
     Private ReadOnly Loja As String = Path.Combine(Pasta, "Loja.mdb")
 
     ' Till of a day with opening balance, sales of orders 1 (DINHEIRO) and 2 (CARTAO), a SANGRIA and an OUTROS.
@@ -24,32 +23,6 @@ Public Class RelatoriosTests
         Return If(arquivos.Length = 1, File.ReadAllText(arquivos(0)), Nothing)
     End Function
 
-    ' Each step acts, in order, on the next open form of its type; with no step left, open dialogs are closed.
-    Private WithEvents Vigia As New Timer With {.Interval = 50}
-    Private ReadOnly Passos As New Queue(Of Tuple(Of String, Action(Of Form)))
-
-    Private Sub Quando(tipo As String, acao As Action(Of Form))
-        Passos.Enqueue(Tuple.Create(tipo, acao))
-        Vigia.Start()
-    End Sub
-
-    Private Sub Vigia_Tick(sender As Object, e As EventArgs) Handles Vigia.Tick
-        If Passos.Count = 0 Then
-            For Each m In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.GetType.Name <> "MessageBoxForm").ToList
-                m.Close()
-            Next
-            Return
-        End If
-        Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType.Name = Passos.Peek.Item1)
-        If f Is Nothing Then Return
-        f.BeginInvoke(Passos.Dequeue.Item2, f)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Vigia.Stop() : Passos.Clear()
-        Global.Caixa.My.MyProject.Forms.Caixa = Nothing
-    End Sub
-
     ' LOJAMODELO, answer No: the summary (after its print dialog); only the right to query (idfuncao 59) lets it.
     ' Answer Yes: the detailed closing, with the summary's totals (a negative entry is sangria, OUTROS negated).
     <Fact>
@@ -57,7 +30,7 @@ Public Class RelatoriosTests
         Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S", "LOJAMODELO CENTRO")
         Executar(Loja, $"insert into caixa (lançamento, Data, Recebimento, Documento, Valor) values (6,'{Format(Today, "yyyy-MM-dd")}','DEVOLUCAO',0,-10)")
         CodigoDoUsuario = "7"
-        Quando("DialogForm", Sub(f) f.Close())
+        Quando(Of Form)(Sub(f) f.Close(), "DialogForm")  ' the print dialog
         caixa.cmdRelatorios.PerformClick()
         Assert.Contains("Usuário Sem Permissão.", Mensagens)
         Assert.Null(Impresso(""))
@@ -119,13 +92,12 @@ Public Class RelatoriosTests
             s.txtSenha.Text = senha
             s.cmdOK.PerformClick()
         End Sub
-        Quando("SenhaConfigCaixa", Sub(f)
+        Quando(Of SenhaConfigCaixa)(Sub(f)
             Entrar(f, "errada")
-            vazia = CType(f, SenhaConfigCaixa).txtSenha.Text
+            vazia = f.txtSenha.Text
             Entrar(f, "SenhaNova")
         End Sub)
-        Quando("frmConfigCaixa", Sub(f)
-            Dim c = CType(f, frmConfigCaixa)
+        Quando(Of frmConfigCaixa)(Sub(c)
             lido = Mostra(c)
             c.CheckNFCe.Checked = True
             c.cboxAtualizaPedidos.SelectedIndex = 3
@@ -141,8 +113,8 @@ Public Class RelatoriosTests
         Assert.Equal("300000", TempoDeAtualizacaoDePedidos)
         Assert.True(caixa.Timer1.Enabled)
 
-        Quando("SenhaConfigCaixa", Sub(f) Entrar(f, "SenhaNova"))
-        Quando("frmConfigCaixa", Sub(f)
+        Quando(Of SenhaConfigCaixa)(Sub(f) Entrar(f, "SenhaNova"))
+        Quando(Of frmConfigCaixa)(Sub(f)
             relido = Mostra(f)
             f.Close()
         End Sub)

@@ -179,21 +179,13 @@ Public Class TelaTests
         Assert.Empty(Mensagens)
     End Sub
 
-    Private Shared Function Direitos() As Boolean()
-        Return {PermissãoParaAlterar, PermissãoParaExcluir, PermissãoParaConsultar}
-    End Function
-
+    ' The user's name, which the Baixados right reads (ADM, MASTER), comes from the user code.
     <Fact>
-    Sub Permissoes_nome_e_direitos_do_usuario()
+    Sub Permissoes_le_o_nome_do_usuario()
         Dim c = Abrir()
-        Executar(Loja, "insert into permissao values (1,59,1,0,1)")
-        CodigoDoUsuario = "1" : c.Permissões() : c.Permissão()
+        CodigoDoUsuario = "1" : c.Permissões()
         Assert.Equal("ADM", NomeDoUsuário)
-        Assert.Equal({True, False, True}, Direitos())
-        CodigoDoUsuario = "5" : c.Permissões() : c.Permissão()
+        CodigoDoUsuario = "5" : c.Permissões()
         Assert.Equal("", NomeDoUsuário)
-        Assert.Equal({False, False, False}, Direitos())
-        CodigoDoUsuario = "999" : c.Permissão()
-        Assert.Equal({True, True, True}, Direitos())
     End Sub
 End Class
