@@ -66,7 +66,7 @@ Partial Class FrmCPF
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.cmdCancelar
-        Me.ClientSize = New System.Drawing.Size(379, 120)
+        Me.ClientSize = New System.Drawing.Size(379, 150)
         Me.ControlBox = False
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.TxtCPF)

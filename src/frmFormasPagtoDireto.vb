@@ -69,7 +69,7 @@ Public Class frmFormasPagtoDireto
         dgvFormasPagto_Direto.Columns.Clear()
 
         With dgvFormasPagto_Direto.RowTemplate
-            .Height = 20
+            .Height = 30  ' Mono paints no Arial 16 text in a shorter row, whatever AutoSizeRowsMode says
             .MinimumHeight = 20
         End With
 
