@@ -17,6 +17,7 @@ Partial Public Class Caixa
         Empresa = oempresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         If Empresa Is Nothing Then
             MsgBox("Empresa não localizada: " & CódigoDaEmpresa, MsgBoxStyle.Information)
+            Return Nothing
         End If
 
 
@@ -50,7 +51,8 @@ Partial Public Class Caixa
         For x = 1 To ListaDePedidos.Count - 1
             If ListaDePedidos(x).Descrição.Trim = "" Then
                 Produto = oProduto.ConsultarProdutoPorCódigo(ListaDePedidos(x).produto)
-                ListaDePedidos(x).Descrição = Produto.estoque_descrição
+                ' A missing product keeps the blank; the second loop stops on it.
+                If Produto IsNot Nothing Then ListaDePedidos(x).Descrição = Produto.estoque_descrição
             End If
             ' A line counts as a discount if its description contains "DESCONTO" anywhere. Its
             ' amount is taken as the negated value if negative, else its desconto field if
@@ -200,10 +202,11 @@ Partial Public Class Caixa
                 ListaDePedidos(x).Descrição = Produto.estoque_descrição
             End If
 
-            ' Lines with a negative value or quantity, or described exactly "DESCONTO", are not
-            ' products. They were already folded into ws_DescontoTotal and get no [ProdutoNNN]
-            ' section. ws_Item counts only the items written and numbers every per-item section.
-            If ListaDePedidos(x).valor < 0 Or ListaDePedidos(x).qte < 0 Or ListaDePedidos(x).Descrição.Trim.ToUpper = "DESCONTO" Then
+            ' Lines with a negative value or quantity, or whose description contains "DESCONTO",
+            ' are not products. The discount ones were already folded into ws_DescontoTotal and get
+            ' no [ProdutoNNN] section. ws_Item counts only the items written and numbers every
+            ' per-item section.
+            If ListaDePedidos(x).valor < 0 Or ListaDePedidos(x).qte < 0 Or ListaDePedidos(x).Descrição.ToUpper.Contains("DESCONTO") Then
                 Continue For
             End If
             ws_Item += 1
@@ -386,7 +389,8 @@ Partial Public Class Caixa
             ws_linha &= vbNewLine
 
             'Pis ini
-            If Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "" Then
+            ' An item without a rule takes the product's own PIS/COFINS codes, as with no PIS setting.
+            If ws_Regras And (Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "") Then
                 If Empresa.h.Contains("LOJAEXEMPLO") Then
                     ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbNewLine
                     ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbNewLine
@@ -563,6 +567,7 @@ Partial Public Class Caixa
             LogSefaz.log(ws_linha, App_Path() & "\SAT\sat.ini")
         Catch ex As Exception
             MsgBox("Erro Gerando Arquivo Txt. " & Err.Description)
+            Exit Function
         Finally
             ws_erro = 0
         End Try
@@ -620,7 +625,7 @@ Partial Public Class Caixa
                 Rejeição = False
                 ws_função = "ImprimirExtratoVenda"
                 LimparLogSAT.logEvento(PathSaiNfe)
-                MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat, PathEntNfe)
+                MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
                 Do While Dir(PathSaiNfe) = ""
                 Loop
 

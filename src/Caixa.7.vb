@@ -41,7 +41,7 @@ Partial Public Class Caixa
             MsgBox("Atenção, Esta NFe, Já Esta Autorizada, Chave: " + RegFatura.Chave)
             If (MsgBox("Deseja Reimprimir ?", vbYesNo + vbQuestion)) = vbNo Then
             Else
-                ImprimirDanfeACBR(RegFatura.Número)
+                ImprimirDanfeACBR(RegFatura.Chave)
                 Exit Sub
             End If
         Else
@@ -163,14 +163,15 @@ Partial Public Class Caixa
 
             Catch ex As Exception
                 MsgBox("Erro Mudando Status. " & ex.Message)
+                Conexao.Close()
 
             End Try
 
             '' Copiar arquivo para nfe
             CopiaXMLAutorizados(RegFatura.Chave)
             ' The print command points the monitor at the copy in RespostasDanfe\Autorizadas, so
-            ' the copy just above must run first. Both build that folder from the NotaFiscal
-            ' section's PathAcBrNfeMonitor and must keep reading the same key.
+            ' the copy just above must run first. Both build that folder from PathAcBrNfeMonitor,
+            ' the monitor folder that Verificar_ACBR resolved.
             ImprimirDanfeACBR(RegFatura.Chave)
 
             MsgBox("Operação Concluída. ", MsgBoxStyle.Information)
@@ -286,15 +287,22 @@ Partial Public Class Caixa
                 ws_função = "CNPJ"
                 LimparLog.log(PathSaiNfe)
                 MeuLog.log("NFe.CNPJCertificado", PathEntNfe)
-                ' This wait has no counter, so it loops for as long as SAI.txt is absent.
+                ' Like the certificate query, this wait gives up after about 10 seconds.
+                Contador = 0
                 While Dir(PathSaiNfe) = ""
                     System.Threading.Thread.Sleep(1000)
+                    Contador = Contador + 1
+                    If Contador > 10 Then
+                        ws_ok = False
+                        Exit While
+                    End If
                 End While
 
                 LerLog.log(ws_nota, PathSaiNfe)
                 If ws_ok = True Then
                     If Xmotivo <> EliminaPontoseBarras(Empresas.cgc) Then
                         MsgBox("Atenção! CNPJ do certificado: " & Xmotivo & " , difere do cadastro da empresa: " & Empresas.cgc, MsgBoxStyle.Critical)
+                        Me.Cursor = Cursors.Default
                         Exit Sub
                     End If
                 End If
@@ -303,6 +311,7 @@ Partial Public Class Caixa
                 MsgBox("Verique se o Certificado esta conectado no Computador.", MsgBoxStyle.Critical)
             End If
         End If
+        Me.Cursor = Cursors.Default
     End Sub
 
     Function VerificarSAT_ACBR()
@@ -311,9 +320,16 @@ Partial Public Class Caixa
         LimparLog.log(PathSaiNfe)
         MeuLog.log("SAT.Inicializar", PathEntNfe)
 
-        ' None of the SAT waits has a limit, so the form stays blocked until the monitor answers.
+        ' Each SAT wait gives up after about 10 seconds, as the certificate query does, and counts
+        ' as a failed reply.
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 10 Then
+                ws_ok = False
+                Exit While
+            End If
         End While
         System.Threading.Thread.Sleep(1000)
 
@@ -327,8 +343,14 @@ Partial Public Class Caixa
         ws_função = "Inicializar"
         LimparLog.log(PathSaiNfe)
         MeuLog.log("SAT.ConsultarSAT", PathEntNfe)
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 10 Then
+                ws_ok = False
+                Exit While
+            End If
         End While
         System.Threading.Thread.Sleep(1000)
 
@@ -347,8 +369,14 @@ Partial Public Class Caixa
             LimparLog.log(PathSaiNfe)
             MeuLog.log("SAT.ConsultarStatusOperacional", PathEntNfe)
 
+            Contador = 0
             While Dir(PathSaiNfe) = ""
                 System.Threading.Thread.Sleep(1000)
+                Contador = Contador + 1
+                If Contador > 10 Then
+                    ws_ok = False
+                    Exit While
+                End If
             End While
             System.Threading.Thread.Sleep(1000)
 
@@ -402,8 +430,8 @@ Err_Fu_le_Meuini:
         ' When the file is missing, nothing is copied and no message is shown.
         If System.IO.File.Exists(App_Path() & "\NFe" & "\" & arquivo) Then
             FileCopy(App_Path() + "\Nfe\" + arquivo, App_Path() & "\nfe\NFCe\xml\autorizadas\" & arquivo)
-            ' The destination comes from the NotaFiscal section only, not from caixa.
-            FileCopy(App_Path() & "\nfe\" & arquivo, Fu_le_Meuini("NotaFiscal", "PathAcBrNfeMonitor", 200).Trim + "\respostasdanfe\Autorizadas\" + arquivo)
+            ' The destination is under the monitor folder that Verificar_ACBR resolved.
+            FileCopy(App_Path() & "\nfe\" & arquivo, PathAcBrNfeMonitor.Trim + "\respostasdanfe\Autorizadas\" + arquivo)
         End If
     End Sub
 
@@ -413,7 +441,7 @@ Err_Fu_le_Meuini:
         Me.Refresh()
         Contador = 0
         LimparLog.log(PathSaiNfe)
-        MeuLog.log("NFE.ImprimirDanfe(" + Fu_le_Meuini("NotaFiscal", "PathAcBrNfeMonitor", 200).Trim + "\RespostasDanfe\Autorizadas\" + chave + "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.ImprimirDanfe(" + PathAcBrNfeMonitor.Trim + "\RespostasDanfe\Autorizadas\" + chave + "-nfe.xml)", PathEntNfe)
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
             Contador = Contador + 1

@@ -120,6 +120,7 @@ Partial Public Class Caixa
         If Trim(DataGridView1.CurrentRow.Cells(1).Value.ToString.ToUpper) = "Consumidor".ToUpper Then
             frmCpfCnpj.ShowDialog()
             If EscCNPJ Then
+                EscCNPJ = False
                 Exit Sub
             End If
         Else
@@ -130,6 +131,7 @@ Partial Public Class Caixa
                 If Cliente.CgcCpf.Trim = "" Then
                     frmCpfCnpj.ShowDialog()
                     If EscCNPJ Then
+                        EscCNPJ = False
                         Exit Sub
                     End If
                 Else
@@ -201,7 +203,7 @@ Partial Public Class Caixa
                             Return False
                         Else
                             If MyDR.Item("flag") = "2" Then
-                                MsgBox("Cupom " & DataGridView1.CurrentRow.Cells(0).Value & " Já Cancelado!", MsgBoxStyle.Critical, "Atenção!")
+                                MsgBox("Cupom " & row.Cells(0).Value & " Já Cancelado!", MsgBoxStyle.Critical, "Atenção!")
                                 Return True
                             End If
                         End If

@@ -23,6 +23,7 @@ Partial Public Class Caixa
         Empresa = oempresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         If Empresa Is Nothing = True Then
             MsgBox("Empresa não localizada: " & CódigoDaEmpresa, MsgBoxStyle.Information)
+            Exit Function
         End If
 
         ' The cpf passed in is the customer ID sent whenever no customer record supplies one.
@@ -56,7 +57,8 @@ Partial Public Class Caixa
             ' reads the description.
             If ListaDePedidos(i).Descrição.Trim = "" Then
                 Produto = oProduto.ConsultarProdutoPorCódigo(ListaDePedidos(i).produto)
-                ListaDePedidos(i).Descrição = Produto.estoque_descrição
+                ' A missing product keeps the blank; the second loop stops on it.
+                If Produto IsNot Nothing Then ListaDePedidos(i).Descrição = Produto.estoque_descrição
             End If
             If ListaDePedidos(i).Descrição.ToUpper.Contains("DESCONTO") Then
                 ItensDesconto += 1
@@ -201,10 +203,10 @@ Partial Public Class Caixa
             If ListaDePedidos(i).Descrição.Trim = "" Then
                 ListaDePedidos(i).Descrição = Produto.estoque_descrição
             End If
-            ' Lines with a negative value or quantity, and lines described exactly as DESCONTO,
-            ' get no product section and do not advance ws_Item. Discount lines reach the receipt
-            ' only through vDesc.
-            If ListaDePedidos(i).valor < 0 Or ListaDePedidos(i).qte < 0 Or ListaDePedidos(i).Descrição.Trim.ToUpper = "DESCONTO" Then
+            ' Lines with a negative value or quantity, and lines whose description contains
+            ' DESCONTO, get no product section and do not advance ws_Item. Discount lines reach the
+            ' receipt only through vDesc.
+            If ListaDePedidos(i).valor < 0 Or ListaDePedidos(i).qte < 0 Or ListaDePedidos(i).Descrição.ToUpper.Contains("DESCONTO") Then
                 Continue For
             End If
             ws_Item = ws_Item + 1
@@ -376,7 +378,8 @@ Partial Public Class Caixa
             ws_linha = ws_linha & Chr(13) & Chr(10)
 
             '<<<----PIS/Cofins---->>>
-            If Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "" Then
+            ' An item without a rule takes the product's own PIS/COFINS codes, as with no PIS setting.
+            If ws_Regras And (Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "") Then
                 If Empresa.NomeEmpresa.Contains("FORMOSA") Then
                     ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
                     ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & Chr(13) & Chr(10)
@@ -390,7 +393,7 @@ Partial Public Class Caixa
                     ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & Chr(13) & Chr(10)
                     ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & Chr(13) & Chr(10)
                     ws_linha = ws_linha & "pCOFINS =" & Fu_le_Meuini("Produto", "COFINS", 10) / 100 & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vCOFINS =" & FormatNumber(ws_TotItem * Fu_le_Meuini("Produto", "COFINS", 10) / 100, 2) & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "vCOFINS =" & FormatNumber((ws_TotItem - ws_DescontoRateado) * Fu_le_Meuini("Produto", "COFINS", 10) / 100, 2) & Chr(13) & Chr(10)
                     ws_linha = ws_linha & Chr(13) & Chr(10)
                 Else ' Outras Empresas
                     ' For other companies only PIS code "01" is taxed, on the full item total.
@@ -544,11 +547,13 @@ Partial Public Class Caixa
         ws_linha = ws_linha & "[ObsFisco001]" & Chr(13) & Chr(10)
         ws_linha = ws_linha & "xCampo = " & Fu_le_Meuini("SAT2", "MensagemFixa", 50).Trim & Chr(13) & Chr(10)
         ws_linha = ws_linha & "xTexto = " & Chr(13) & Chr(10)
-        ' A write failure only shows a message, and the flow still goes on to the bridge call.
+        ' A write failure shows a message and stops before the bridge call, so no earlier sat.ini
+        ' is sent.
         Try
             LogSefaz.log(ws_linha, App_Path() & "\SAT\sat.ini")
         Catch ex As Exception
             MsgBox("Erro Gerando Arquivo Txt. " & Err.Description)
+            Exit Function
         Finally
             ws_erro = 0
         End Try
@@ -608,7 +613,7 @@ Partial Public Class Caixa
                 Rejeição = False
                 ws_função = "ImprimirExtratoVenda"
                 LimparLogSAT.logEvento(PathSaiNfe)
-                MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat, PathEntNfe)
+                MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
                 ' Same wait as for the emission, with no pause between checks and no timeout.
                 Do
                 Loop Until Dir$(PathSaiNfe, FileAttribute.Normal) <> ""

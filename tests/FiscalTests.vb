@@ -175,4 +175,178 @@ Public Class FiscalTests
             caixa.Close()
         End Try
     End Sub
+
+    ' Issue 22: the SAT CF-e, the monitor and the fiscal coupon.
+    Private Const ComSAT2 = SAT & vbLf & "[SAT2]" & vbLf & "Ativo=S"
+
+    ' The start's SAT choice: SAT2 issues through ImprimirSATACBR_2.
+    Private Sub EscolherSAT(sat2 As Boolean)
+        If sat2 Then Quando(Of SelecionarSAT)(Sub(f)
+                                                 f.ComboSelecionarSAT.SelectedItem = "SAT2"
+                                                 f.Button1.PerformClick()
+                                             End Sub)
+    End Sub
+
+    <Fact>
+    Sub SAT_senha_da_configuracao_vem_do_estoque_ini()
+        Dim caixa As Global.Caixa.Caixa = Nothing, aberta = False
+        Try
+            caixa = Iniciar("VerificarStatusOperacional=N", SAT & vbLf & "SenhaConfig=1234", "")
+            Quando(Of frmConfigSAT)(Sub(f)
+                                        aberta = True
+                                        f.Close()
+                                    End Sub)
+            Quando(Of FrmSenha_ConfigSAT)(Sub(f)
+                                              f.txtdSenhaSAT.Text = "1234"
+                                              f.cmdOK.PerformClick()
+                                              f.Close()
+                                          End Sub)
+            Quando(Of frmSATExplore)(Sub(f)
+                                         f.cmdConfigSAT.PerformClick()
+                                         f.Close()
+                                     End Sub)
+            caixa.cmdSATCFe.PerformClick()
+        Finally
+            Parar()
+        End Try
+        Assert.True(aberta)
+        caixa.Close()
+    End Sub
+
+    ' A line whose description holds DESCONTO is a discount (first loop) and no product.
+    <Fact>
+    Sub SAT_linha_de_DESCONTO_com_valor_positivo_so_desconta()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar("VerificarStatusOperacional=N", SAT, Item & "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 2, 'P1', 'DESCONTO ESPECIAL', 1, 5, 0);" &
+                            $"update pedidos set valor = 25; insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 25)")
+            Mensagens.Clear()
+            Clicar(caixa, "cmdCFe")
+        Finally
+            Parar()
+        End Try
+        Assert.Empty(Mensagens)
+        Assert.Equal("10 1 25", Sel("SAT", "select pedido||' '||flag||' '||Valor from PedidosSAT"))
+        caixa.Close()
+    End Sub
+
+    ' Two orders issued together: the other order's product has no SAT rule; with a PIS setting it still goes out.
+    <Theory, InlineData(False), InlineData(True)>
+    Sub SAT_produto_sem_regra_com_PIS_configurado_sai_com_os_codigos_do_produto(sat2 As Boolean)
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            EscolherSAT(sat2)
+            caixa = Iniciar("VerificarStatusOperacional=N" & vbLf & "[Produtos]" & vbLf & "PIS=1", If(sat2, ComSAT2, SAT),
+                            "insert into produtos (estoque_codigo, estoque_descrição, estoque_unidade, estoque_CodBarras, NCM, cest, SitTributária, tributo) values ('P3', 'BORRACHA', 'UN', '', '40169200', '', '0103', 0);" &
+                            "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 1, 'P3', 'BORRACHA', 1, 10, 0), (11, 1, 'P1', 'CANETA', 2, 15, 0);" &
+                            $"update pedidos set valor = 10; insert into pedidos (número, data, cliente, valor, desconto, obs, status) values (11, '{Hoje}', 5, 30, 0, '', '1');" &
+                            $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 10), (2, '{Hoje}', 'DINHEIRO', 11, 11, 30)")
+            Mensagens.Clear()
+            caixa.DataGridView1.Rows(1).Selected = True
+            Clicar(caixa, "cmdCFe")
+        Finally
+            mVariaveisConfig.SATEcfAtivo2 = False
+            Parar()
+        End Try
+        Assert.Equal({"Regra : 0103 não encontrada para o produto:  P3"}, Mensagens)
+        Assert.Equal("10 1 40", Sel("SAT", "select pedido||' '||flag||' '||Valor from PedidosSAT"))
+        caixa.Close()
+    End Sub
+
+    ' FORMOSA with a sale-wide discount: COFINS on the same discounted base as PIS.
+    <Fact>
+    Sub SAT2_FORMOSA_COFINS_sobre_a_base_com_desconto()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            EscolherSAT(True)
+            caixa = Iniciar("VerificarStatusOperacional=N" & vbLf & "[Produto]" & vbLf & "PIS=1" & vbLf & "COFINS=3", ComSAT2,
+                            Item & "insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 2, 'P1', 'DESCONTO', 1, -10, 0);" &
+                            $"update pedidos set valor = 20; insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 20)")
+            Executar(Path.Combine(Pasta, "Empresa.mdb"), "update empresa set empresa = 'LOJA FORMOSA'")
+            Clicar(caixa, "cmdCFe")
+        Finally
+            mVariaveisConfig.SATEcfAtivo2 = False
+            Parar()
+        End Try
+        Dim ini = File.ReadAllText(Path.Combine(Pasta, "SAT", "sat.ini"))
+        Assert.Contains("vPIS =0,20" & vbCrLf, ini)
+        Assert.Contains("vCOFINS =0,60" & vbCrLf, ini)
+        caixa.Close()
+    End Sub
+
+    ' sat.ini that can't be written (held open by another program): the earlier sale's file is not sent.
+    <Theory, InlineData(False), InlineData(True)>
+    Sub SAT_sat_ini_que_nao_se_grava_nao_emite_o_cupom_anterior(sat2 As Boolean)
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            EscolherSAT(sat2)
+            caixa = Iniciar("VerificarStatusOperacional=N", If(sat2, ComSAT2, SAT), Item & $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            Clicar(caixa, "cmdCFe")
+            Executar(Path.Combine(Pasta, "Loja.mdb"), $"insert into pedidos (número, data, cliente, valor, desconto, obs, status) values (11, '{Hoje}', 5, 15, 0, '', '1');" &
+                     $"insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (11, 1, 'P1', 'CANETA', 1, 15, 0); insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (2, '{Hoje}', 'DINHEIRO', 11, 11, 15)")
+            Tecla(caixa, Keys.F2)
+            Mensagens.Clear()
+            Using aberto As New FileStream(Path.Combine(Pasta, "SAT", "sat.ini"), FileMode.Open, FileAccess.Read, FileShare.Read)
+                Clicar(caixa, "cmdCFe")
+            End Using
+        Finally
+            mVariaveisConfig.SATEcfAtivo2 = False
+            Parar()
+        End Try
+        Assert.Equal("10", Sel("SAT", "select group_concat(pedido) from PedidosSAT"))
+        Assert.StartsWith("Erro Gerando Arquivo Txt.", Mensagens.Single())
+        caixa.Close()
+    End Sub
+
+    ' A monitor that takes the command and never answers: the thread takes it from ENT.txt before the stand-in
+    ' reads it. If the start has not ended 30 seconds later, it answers resposta itself, and Respondido says so.
+    Private Respondido, Pronto As Boolean
+    Private Sub NaoResponder(comando As String, resposta As String)
+        Dim ent = Path.Combine(Mon, "ENT.txt")
+        Dim t As New Threading.Thread(Sub()
+                                          Do
+                                              Try
+                                                  If File.Exists(ent) AndAlso File.ReadAllText(ent).StartsWith(comando) Then File.Delete(ent) : Exit Do
+                                              Catch ex As IOException
+                                              End Try
+                                              Threading.Thread.Sleep(20)
+                                          Loop
+                                          For i = 1 To 1500
+                                              If Pronto Then Return
+                                              Threading.Thread.Sleep(20)
+                                          Next
+                                          Respondido = True
+                                          File.WriteAllText(Path.Combine(Mon, "SAI.txt"), resposta)
+                                      End Sub) With {.IsBackground = True}
+        t.Start()
+    End Sub
+
+    <Fact>
+    Sub SAT_inicializacao_sem_resposta_nao_prende_o_caixa()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            NaoResponder("SAT.Inicializar", "OK: SAT inicializado")
+            caixa = Iniciar("VerificarStatusOperacional=S", SAT, "")
+            Pronto = True
+        Finally
+            Parar()
+        End Try
+        Assert.False(Respondido)
+        Assert.Contains("*** ACBrSAT não foi inicializado corretamente ***", Mensagens)
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub NFCe_CNPJ_do_certificado_sem_resposta_nao_prende_o_caixa()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            NaoResponder("NFe.CNPJCertificado", "OK: 11222333000181")
+            caixa = Iniciar(NFCe & Mon, "", "")
+            Pronto = True
+        Finally
+            Parar()
+        End Try
+        Assert.False(Respondido)
+        caixa.Close()
+    End Sub
 End Class
