@@ -38,7 +38,7 @@ Partial Public Class Caixa
         ' args(0) is the executable path.
         If System.Environment.GetCommandLineArgs.Length > 1 Then
             CódigoDaEmpresa = args(1)
-            CodigoDoUsuario = args(2)
+            If args.Length > 2 Then CodigoDoUsuario = args(2)
         End If
 
         ' Every WritePrivateProfileString call below writes to this file, and it is assigned
@@ -84,6 +84,7 @@ Partial Public Class Caixa
             Else
                 CodVenda = 1
             End If
+            MyDR.Close()
 
         Catch ex As Exception
             MsgBox("Erro verificando código de venda. " & ex.Message)
@@ -103,6 +104,7 @@ Partial Public Class Caixa
             Else
                 CodRetirada = 0
             End If
+            MyDR.Close()
 
         Catch ex As Exception
             MsgBox("Erro verificando código de venda(Retirada). " & ex.Message)
@@ -122,6 +124,7 @@ Partial Public Class Caixa
             Else
                 CodNota = 0
             End If
+            MyDR.Close()
 
         Catch ex As Exception
             MsgBox("Erro verificando código de venda(Nota). " & ex.Message)
@@ -249,9 +252,9 @@ Partial Public Class Caixa
         If Format(Month(Today), "00") > Format(Month(CDate(Fu_le_Meuini("SAT", "DataEnvioXML", 20))), "00") Then
 
             If Fu_le_Meuini("SAT", "Pathcfe", 200).Trim = "" Then
-                ' An ACBr path containing "c:\" is stored as it is. Any other path is joined to
-                ' PathAcBrNfeMonitor.
-                If Fu_le_MeuiniACBR("sat", "PathCFe", 200).Contains("c:\") Then
+                ' An ACBr path containing "c:\" (either case) is stored as it is. Any other path is
+                ' joined to PathAcBrNfeMonitor.
+                If Fu_le_MeuiniACBR("sat", "PathCFe", 200).ToLower.Contains("c:\") Then
                     WritePrivateProfileString("SAT", "pathcfe", Fu_le_MeuiniACBR("sat", "PathCFe", 200).Trim, ArquivoIni)
                 Else
                     WritePrivateProfileString("SAT", "pathcfe", PathAcBrNfeMonitor & "\" & Fu_le_MeuiniACBR("sat", "PathCFe", 200).Trim, ArquivoIni)
@@ -293,6 +296,7 @@ Partial Public Class Caixa
                         + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         Me.Cursor = Cursors.WaitCursor
                         Try
+                            Conexao.Close()
                             Conexao = New OleDb.OleDbConnection(ConnectionString)
                             If Conexao.State = ConnectionState.Closed Then
                                 Conexao.Open()
@@ -318,6 +322,7 @@ Partial Public Class Caixa
                         ' This delete runs in its own Try, so pedidos are purged even if the caixa
                         ' delete failed.
                         Try
+                            Conexao.Close()
                             Conexao = New OleDb.OleDbConnection(ConnectionString)
                             If Conexao.State = ConnectionState.Closed Then
                                 Conexao.Open()
@@ -337,9 +342,9 @@ Partial Public Class Caixa
                             Me.Cursor = Cursors.Default
                             MsgBox("Erro excluindo registros pedidos. " & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Erro")
                         End Try
-                        ' The stored value is the cutoff date, not today. It is written whether or
-                        ' not the deletes succeeded.
-                        WritePrivateProfileString("Caixa", "DataLimpezaRegistros", Today.AddDays(-90), ArquivoIni)
+                        ' The stored value is today, so the next cleanup comes 90 days later. It is
+                        ' written whether or not the deletes succeeded.
+                        WritePrivateProfileString("Caixa", "DataLimpezaRegistros", Today.ToShortDateString, ArquivoIni)
                     End If
                 End If
 
@@ -347,6 +352,7 @@ Partial Public Class Caixa
         End If
 
         ' The counter queries below use this new connection.
+        Conexao.Close()
         Conexao = New OleDb.OleDbConnection(ConnectionString)
         If Conexao.State = ConnectionState.Closed Then
             Conexao.Open()

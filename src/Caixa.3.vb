@@ -19,6 +19,7 @@ Partial Public Class Caixa
             MySql = "   SELECT *  FROM fatura  WHERE emissão >= ? AND natureza = 'NFC-e'  ORDER BY número "
         End If
 
+        Conexao.Close()
         Conexao = New OleDbConnection(ConnectionString)
         If Conexao.State = ConnectionState.Closed Then Conexao.Open()
         cmd = New OleDbCommand(MySql, Conexao)
@@ -33,6 +34,7 @@ Partial Public Class Caixa
         ' raised.
         If MyDR.Read Then
         Else
+            MyDR.Close()
             Exit Sub
         End If
         ' Val turns a non-numeric número into 0, which then acts as the starting number.
@@ -49,16 +51,13 @@ Partial Public Class Caixa
             If Not ultimo = Val(MyDR.Item("número")) Then
 
 
-                ' Each skipped number is judged by the motivo of the next existing row, not its
-                ' own. Example: rows 100, 101, 104 list 102 and 103 only when row 104's motivo is
-                ' set and has none of the excluded texts.
+                ' Each skipped number is listed unless the next existing row is a cancellation or
+                ' an INUTIL. Example: rows 100, 101, 104 list 102 and 103 when row 104's motivo is
+                ' empty or holds neither text.
                 While ultimo < Val(MyDR.Item("número"))
-                    If Not IsDBNull(MyDR.Item("motivo")) Then
-                        If Not (MyDR.Item("Motivo").ToString.Contains("Cancelamento") Or MyDR.Item("Motivo").ToString.Contains("INUTIL") Or MyDR.Item("Motivo").ToString.Contains("INUTIL.") Or MyDR.Item("Motivo").ToString.Contains("Autorizado o uso da NF-e")) Then
-                            ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
-                            contador += 1
-                        End If
-
+                    If IsDBNull(MyDR.Item("motivo")) OrElse Not (MyDR.Item("Motivo").ToString.Contains("Cancelamento") Or MyDR.Item("Motivo").ToString.Contains("INUTIL") Or MyDR.Item("Motivo").ToString.Contains("INUTIL.")) Then
+                        ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não localizada<br>" & vbCrLf
+                        contador += 1
                     End If
 
                     ultimo = ultimo + 1
@@ -84,6 +83,7 @@ Partial Public Class Caixa
             If contador > 100 Then Exit While
 
         End While
+        MyDR.Close()
 
         If contador > 0 Then
             ' Above 20 entries the dialog shows only a short warning, while the email still
@@ -348,9 +348,9 @@ Partial Public Class Caixa
                 Else
                     Cursor = Cursors.Default
                     MsgBox("Atenção! Monitor não encontrado em : " & PathAcBrNfeMonitor & "\ACBrMonitor.exe, Entrar em Contato com o Suporte.")
+                    Exit Sub
                 End If
 
-                ' This message is shown even when the monitor executable was not found.
                 MsgBox("Monitor reiniciado.", MsgBoxStyle.Information)
 
             Case Keys.Return
@@ -464,6 +464,10 @@ Partial Public Class Caixa
 
 
                 MsgBox("Função Executada Com Sucesso!", MsgBoxStyle.Information, "GARMEVIO")
+            Else
+                ' Closing the empty select's reader closes the connection, which the index below needs.
+                MyDR.Close()
+                Conexao.Open()
             End If
 
 
@@ -500,6 +504,7 @@ Partial Public Class Caixa
 
         Catch ex As Exception
             MsgBox("Erro Cria Novos Campos (Alter Table) " & ex.Message, MsgBoxStyle.Exclamation, "Atenção")
+            If ConexaoSAT.State = ConnectionState.Open Then ConexaoSAT.Close()
         End Try
 
 

@@ -245,10 +245,12 @@ Partial Public Class Caixa
             If MyDrVerificar.HasRows Then
                 MyDrVerificar.Read()
                 MsgBox("Caixa já aberto para data de " & Today & " valor R$ " & MyDrVerificar("valor"), MsgBoxStyle.Information)
+                MyDrVerificar.Close()
                 Exit Sub
 
             End If
 
+            MyDrVerificar.Close()
             frmAberturaCaixa.Show()
             Exit Sub
 
@@ -314,7 +316,7 @@ Partial Public Class Caixa
                             If MsgBox("Pedido " & dgvLinha.Cells(0).Value & " não foi Recebido.", MsgBoxStyle.Critical, " Impressao_Manual_Cupom_Fiscal") Then Exit Sub
                         Else
                             If MsgBox("Pedido " & dgvLinha.Cells(0).Value & "  não foi Recebido, Confirma Impressão ", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Atenção!") = MsgBoxResult.No Then Exit Sub
-                            LInhaLog = LInhaLog & Now & " - emitindo sat de pedido não recebido: " & UltimoPedido & vbCrLf
+                            LInhaLog = LInhaLog & Now & " - emitindo sat de pedido não recebido: " & dgvLinha.Cells(0).Value & vbCrLf
                         End If
                     End If
 
@@ -362,7 +364,7 @@ Partial Public Class Caixa
         Me.ListaDePedidos = Me.OPedidos.ConsultarPedido(UltimoPedido)
         If Me.ListaDePedidos Is Nothing Then
             MsgBox("erro na leitura do pedido: " & UltimoPedido, MsgBoxStyle.Information)
-
+            Exit Sub
         End If
 
         Me.ListaDeErros = ""
@@ -431,11 +433,17 @@ Partial Public Class Caixa
 
                             Try
                                 If Conexao.State = ConnectionState.Closed Then Conexao.Open()
-                                ' Any delete error is ignored, and the payment form still opens.
-                                cmd = New OleDbCommand("delete * from caixa where documento = ?", Conexao)
+                                ' A delete error is shown and stops here, before the payment form.
+                                If TipoBcoDados = "SQL" Then
+                                    cmd = New OleDbCommand("delete from caixa where documento = ?", Conexao)
+                                Else
+                                    cmd = New OleDbCommand("delete * from caixa where documento = ?", Conexao)
+                                End If
                                 cmd.Parameters.AddWithValue("@documento", UltimoPedido)
                                 cmd.ExecuteNonQuery()
                             Catch ex As Exception
+                                MsgBox("erro ao excluir lançamento caixa. " + Err.Description, MsgBoxStyle.Critical)
+                                Exit Sub
                             End Try
 
                             frmFormasPagtoDireto.ShowDialog()

@@ -20,7 +20,7 @@ Partial Public Class Caixa
         Empresa = oempresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         If Empresa Is Nothing Then
             MsgBox("empresa não localizada.", MsgBoxStyle.Critical)
-
+            Exit Sub
         End If
 
         If TipoBcoDados = "SQL" Then
@@ -39,7 +39,7 @@ Partial Public Class Caixa
         End If
         Try
             ' The configured printer becomes the Windows default only while printing. It is set
-            ' back to ImpressoraPadrão after EndDoc, and only when the same key is non-empty.
+            ' back to ImpressoraPadrão when printing ends or fails, only when the same key is non-empty.
             If Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim <> "" Then
                 ImpressoraPadrão = GetDefaultPrinter()
                 SetPrinterDefault(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
@@ -102,12 +102,12 @@ Partial Public Class Caixa
             ' not lower it. Opening 100 with sales 250 prints 350.
             Printer.Print(TAB(0), "Saldo de caixa  : ", TAB(33), FormatNumber(Totalsi + TOTVENDA, 2))
             Printer.EndDoc()
+        Catch ex As Exception
+            MsgBox("Erro na impressão, verificar impressora padrão: " + Err.Description)
+        Finally
             If Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim <> "" Then
                 SetDefaultPrinter(ImpressoraPadrão)
             End If
-        Catch ex As Exception
-            MsgBox("Erro na impressão, verificar impressora padrão: " + Err.Description)
-
         End Try
         Cursor = Cursors.Default
 
@@ -148,6 +148,7 @@ Partial Public Class Caixa
                         PermissãoParaConsultar = True
                     End If
                 End If
+                MyDR.Close()
 
             Catch ex As Exception
                 MsgBox("Erro Durante Leitura de Permissões de Usuário: " + Err.Description)
@@ -275,6 +276,7 @@ Partial Public Class Caixa
             Next
             Try
 
+                Conexao.Close()
                 Conexao = New OleDbConnection(ConnectionString)
                 Conexao.Open()
                 If TipoBcoDados = "SQL" Then
@@ -307,6 +309,7 @@ Partial Public Class Caixa
                 cmd.Parameters.AddWithValue("@numdoc", If(NúmeroDoPedido, ""))
                 cmd.ExecuteNonQuery()
                 LInhaLog = LInhaLog & Now & " movimento excluido " & NúmeroDoPedido & vbNewLine
+                Conexao.Close()
                 MsgBox("recebimento Excluído.", MsgBoxStyle.Information)
 
 
@@ -321,6 +324,7 @@ Partial Public Class Caixa
         Else
             Try
 
+                Conexao.Close()
                 Conexao = New OleDbConnection(ConnectionString)
                 Conexao.Open()
                 If TipoBcoDados = "SQL" Then
@@ -350,6 +354,7 @@ Partial Public Class Caixa
             Catch ex As Exception
                 MsgBox("erro ao atualizar status no pedido. " + Err.Description, MsgBoxStyle.Critical)
             End Try
+            Conexao.Close()
 
             MsgBox("recebimento Excluído.", MsgBoxStyle.Information)
 

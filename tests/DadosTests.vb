@@ -66,7 +66,7 @@ Public Class DadosTests
         Frm.Caixa_Load(Frm, EventArgs.Empty)
         Assert.Equal(Iso(corte.AddDays(1)), Consultar("Loja", "select group_concat(data) from caixa"))
         Assert.Equal(Iso(corte.AddDays(1)), Consultar("Loja", "select group_concat(data) from pedidos"))
-        Assert.Equal(corte, CDate(Fu_le_Meuini("Caixa", "DataLimpezaRegistros", 12)))
+        Assert.Equal(Today, CDate(Fu_le_Meuini("Caixa", "DataLimpezaRegistros", 12)))
         Assert.Contains("operação concluída.", Mensagens)
     End Sub
 

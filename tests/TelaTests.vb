@@ -188,4 +188,17 @@ Public Class TelaTests
         CodigoDoUsuario = "5" : c.Permissões()
         Assert.Equal("", NomeDoUsuário)
     End Sub
+
+    ' CF-e of an order that another station deleted after the list was read (NFC-e on): told so, nothing more.
+    <Fact>
+    Sub CFe_de_pedido_apagado_avisa_e_para()
+        Dim c = Abrir()
+        Executar(Loja, Pedido(104, 0))
+        c.BtnDoDia.PerformClick()
+        Executar(Loja, "delete from pedidos where número = 104")
+        WritePrivateProfileString("Caixa", "NFCe", "S", ArquivoIni)
+        Respostas("Pedido 104") = DialogResult.Yes
+        c.cmdCFe.PerformClick()
+        Assert.Contains("erro na leitura do pedido: 104", Mensagens)
+    End Sub
 End Class
