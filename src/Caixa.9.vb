@@ -48,7 +48,7 @@ Partial Public Class Caixa
             Dim Printer As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
             Printer.DocumentName = "Caixa-" & Empresa.Fantasia & "-" & Format(DataDoCaixa.Value, "dd/MM/yyyy").Replace("/", "-") & "-" & TimeOfDay.ToShortTimeString.Replace(":", "")
 
-            PrintDialog1.ShowDialog()
+            If PrintDialog1.ShowDialog() <> DialogResult.OK Then Exit Try  ' Cancel prints nothing
 
             Printer.FontName = "Courier New"
             Printer.FontBold = True

@@ -30,7 +30,7 @@ Public Class RelatoriosTests
         Dim caixa = AbrirCaixa("[Caixa]|Fechamento40Colunas=S", "LOJAMODELO CENTRO")
         Executar(Loja, $"insert into caixa (lançamento, Data, Recebimento, Documento, Valor) values (6,'{Format(Today, "yyyy-MM-dd")}','DEVOLUCAO',0,-10)")
         CodigoDoUsuario = "7"
-        Quando(Of Form)(Sub(f) f.Close(), "DialogForm")  ' the print dialog
+        Quando(Of Form)(Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick(), "DialogForm")  ' the print dialog
         caixa.cmdRelatorios.PerformClick()
         Assert.Contains("Usuário Sem Permissão.", Mensagens)
         Assert.Null(Impresso(""))
