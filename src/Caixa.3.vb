@@ -51,12 +51,12 @@ Partial Public Class Caixa
             If Not ultimo = Val(MyDR.Item("número")) Then
 
 
-                ' Each skipped number is listed unless the next existing row is a cancellation or
-                ' an INUTIL. Example: rows 100, 101, 104 list 102 and 103 when row 104's motivo is
-                ' empty or holds neither text.
+                ' Each skipped number is listed with the motivo of the next existing row, unless
+                ' that row is a cancellation or an INUTIL. Example: rows 100, 101, 104 list 102 and
+                ' 103 when row 104's motivo is empty or holds neither text.
                 While ultimo < Val(MyDR.Item("número"))
                     If IsDBNull(MyDR.Item("motivo")) OrElse Not (MyDR.Item("Motivo").ToString.Contains("Cancelamento") Or MyDR.Item("Motivo").ToString.Contains("INUTIL") Or MyDR.Item("Motivo").ToString.Contains("INUTIL.")) Then
-                        ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não localizada<br>" & vbCrLf
+                        ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
                         contador += 1
                     End If
 
