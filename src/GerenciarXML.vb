@@ -472,7 +472,7 @@ Public Class GerenciarXML
 
     ''' <summary>
     ''' Works only on selected rows and copies their authorized XML into the monthly folder under
-    ''' PastaSistema. File.Copy throws if the file is already there.
+    ''' PastaSistema, over a copy already there.
     ''' </summary>
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         If DataGridView1.RowCount = 0 Then
@@ -533,7 +533,7 @@ Public Class GerenciarXML
                         DataGridView1.Rows(i.index).Cells("XML").Value = "XML não autorizado"
                         DataGridView1.Rows(i.index).DefaultCellStyle.BackColor = Color.Red
                     Else
-                        System.IO.File.Copy(PathResposta & "\" & chave & "-nfe.xml", tempPathXML & "\" & chave & "-nfe.xml")
+                        System.IO.File.Copy(PathResposta & "\" & chave & "-nfe.xml", tempPathXML & "\" & chave & "-nfe.xml", True)
                         DataGridView1.Rows(i.index).Cells("XML").Value = "OK"
                         ws_NOTFIS = ws_NOTFIS & "313"
                         ws_NOTFIS = ws_NOTFIS & Space(15)

@@ -174,4 +174,50 @@ Public Class XmlTests
         Assert.Equal("", Fu_le_Meuini("EnvioXML", "ModoEnvio", 10).Trim)
         g.Close()
     End Sub
+
+    ' Issue 24: a cancelled note whose XML is already in the month folder takes its cancellation event along.
+    <Fact>
+    Sub GerenciarXML_nota_cancelada_copia_o_evento()
+        Preparar("")
+        Nota(101, "100")
+        Executar(D & "/Loja.mdb", "update fatura set flag = 'C'")
+        Dim aut = Path.Combine(D, "RespostasDanfe", "Autorizadas"), mesXml = Path.Combine(D, "NFC-e", "XML", MesPasta)
+        Dim evento = "110111" & Chave(101) & "01-proceventoNFE.xml"
+        File.WriteAllText(Path.Combine(aut, evento), "<procEventoNFe/>")
+        Directory.CreateDirectory(mesXml)
+        File.Copy(Path.Combine(aut, Chave(101) & "-nfe.xml"), Path.Combine(mesXml, Chave(101) & "-nfe.xml"))
+        Dim g = Abrir(Of GerenciarXML)()
+        Assert.Equal({"OK - Evento de cancelamento"}, Xml(g))
+        Assert.True(File.Exists(Path.Combine(mesXml, evento)))
+        g.Close()
+    End Sub
+
+    ' Issue 24: NOTFIS a second time copies the selected note again.
+    <Fact>
+    Sub GerenciarXML_NOTFIS_de_novo_na_mesma_nota()
+        Preparar("")
+        Nota(101, "100")
+        Dim g = Abrir(Of GerenciarXML)()
+        g.DataGridView1.Rows(0).Selected = True
+        Clicar(g, "Button5")
+        Clicar(g, "Button5")
+        Assert.Equal(2, Mensagens.Where(Function(m) m = "Operação concluída.").Count)
+        g.Close()
+    End Sub
+
+    ' Issue 24: verifying another period on screen writes that period's list and leaves last month's.
+    <Fact>
+    Sub GerenciarXML_outro_periodo_grava_a_lista_do_seu_mes()
+        Preparar("")
+        Nota(101, "100")
+        Dim g = Abrir(Of GerenciarXML)()
+        g.Data1.Value = DateSerial(Mes.Year, Mes.Month - 1, 1)
+        g.Data2.Value = g.Data1.Value.AddMonths(1).AddDays(-1)
+        Clicar(g, "Button3")
+        Clicar(g, "Button2")
+        Dim lista = Path.Combine(D, "NFC-e", "XML", "ListaFatura-")
+        Assert.True(File.Exists(lista & g.Data1.Value.ToString("MM-yyyy") & ".pdf"))
+        Assert.Contains("00000101", Rodar("pdftotext", """" & lista & MesPasta & ".pdf"" -").StandardOutput.ReadToEnd)
+        g.Close()
+    End Sub
 End Class
