@@ -429,6 +429,8 @@ Public Class GerenciarXML
         ' PathResposta must be set here, before verificar looks for authorized XMLs in it.
         ArquivoIniACBR = PathAcBrNfeMonitor & "\ACBrMonitor.ini"
         PathResposta = PathAcBrNfeMonitor & "\RespostasDanfe\Autorizadas"
+        ' verificar looks for the cancellation events in the same answer folder.
+        pathEvento = PathResposta
 
         ' This is the previous month. In January mes drops to 0, so it wraps to 12 and ano goes
         ' back one year.
