@@ -10,7 +10,7 @@ Public Class GerenciarXML
     Dim oempresas As New BLL.Empresa
     Private empresas As New Model.Empresa
     ''' <summary>
-    ''' Set once on load to the previous month; the PDF file name uses these values.
+    ''' Set once on load to the previous month, the period Data1 and Data2 start with.
     ''' </summary>
     Dim mes, ano As Integer
 
@@ -311,9 +311,8 @@ Public Class GerenciarXML
         page.AddCB_MM(18, 292, New RepString(fpdob, "Pedido: ABA"))
         Dim NomeArquivo As String
         Try
-            ' The name takes mes and ano from the load step, not from Data1, so changing the
-            ' period on screen does not change the file name.
-            NomeArquivo = App_Path() & "\NFC-e\XML\ListaFatura-" & Format(mes, "00") & "-" & ano & ".pdf"
+            ' The name takes the month of Data1, as verificar's month folder does.
+            NomeArquivo = App_Path() & "\NFC-e\XML\ListaFatura-" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & ".pdf"
             report.Save(NomeArquivo)
             System.Diagnostics.Process.Start(NomeArquivo)
 
