@@ -8,8 +8,8 @@ Public Class Email
 
 
     ''' <summary>
-    ''' Mailmsg is a field kept across calls, so each call on the same instance adds to its To, Bcc
-    ''' and attachments. An empty subject returns before anything is added.
+    ''' Mailmsg is a field, disposed with its attachment once the send is tried, so each instance
+    ''' sends one message. An empty subject returns before anything is added.
     ''' </summary>
     Public Function EnviaEmail(ByVal Destino As String, ByVal Assunto As String, ByVal Mensagem As String,
                                ByVal Anexo As String, ByVal AnexoPDF As String, ByVal Docto As String)
@@ -60,6 +60,7 @@ Public Class Email
             If ws_erro = 0 Then
                 MsgBox("E-mail Enviado Com Sucesso", vbInformation)
             End If
+            Mailmsg.Dispose()
         End Try
 
     End Function
