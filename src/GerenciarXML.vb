@@ -199,7 +199,7 @@ Public Class GerenciarXML
         page.AddCB_MM(9, New RepString(fpdob, Produto))
         Produto = "Fone: " & Trim(empresa.Fone)
         If Not IsDBNull(empresa.EndEntrega) Then
-            page.AddCB_MM(12, New RepString(fpdob, " e-mail: " & Trim(empresa.EndEntrega)))
+            page.AddCB_MM(12, New RepString(fpdob, Produto & " e-mail: " & Trim(empresa.EndEntrega)))
         End If
         page.AddLT_MM(190, ydel, New RepString(fpdob, TimeOfDay))
         page.AddLT_MM(190, ydel + 5, New RepString(fpdob, Today))
@@ -488,6 +488,7 @@ Public Class GerenciarXML
         Cursor = Cursors.WaitCursor
         tempPathXML = PastaSistema & "\Nfe\XML\" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & "\"
         Directory.CreateDirectory(tempPathXML)
+        empresas = oempresas.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
 
         ' Builds a fixed-position text record. Field widths come from Mid limits and Space
         ' padding, so changing one length moves every field after it.
