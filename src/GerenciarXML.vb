@@ -72,24 +72,24 @@ Public Class GerenciarXML
                     Else
                         DataGridView1.Rows(i.index).Cells("XML").Value = "OK"
                     End If
-                    ' The cancellation event is only looked for in this branch, when the invoice
-                    ' XML was already in the monthly folder.
-                    If DataGridView1.Rows(i.index).Cells("situação").Value.ToString = "C" Then
-                        If File.Exists(pathEvento & "\110111" & chave & "01-proceventoNFE.xml") Then
-                            ' Copies only when the file is absent, because File.Copy without
-                            ' overwrite throws if the destination exists, and a second run would
-                            ' find it there.
-                            If File.Exists(tempPathXML & "\110111" & chave & "01-proceventoNFE.xml") Then
-                            Else
-                                File.Copy(pathEvento & "\110111" & chave & "01-proceventoNFE.xml", tempPathXML & "\110111" & chave & "01-proceventoNFE.xml")
-                            End If
-                            DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " - Evento de cancelamento"
-                        Else
-                            DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " -Não encontrado Evento"
-                        End If
-                    End If
-
                 End If
+                ' The cancellation event is looked for once the invoice XML is checked, whether it was
+                ' copied now or already in the monthly folder.
+                If DataGridView1.Rows(i.index).Cells("situação").Value.ToString = "C" Then
+                    If File.Exists(pathEvento & "\110111" & chave & "01-proceventoNFE.xml") Then
+                        ' Copies only when the file is absent, because File.Copy without
+                        ' overwrite throws if the destination exists, and a second run would
+                        ' find it there.
+                        If File.Exists(tempPathXML & "\110111" & chave & "01-proceventoNFE.xml") Then
+                        Else
+                            File.Copy(pathEvento & "\110111" & chave & "01-proceventoNFE.xml", tempPathXML & "\110111" & chave & "01-proceventoNFE.xml")
+                        End If
+                        DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " - Evento de cancelamento"
+                    Else
+                        DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " -Não encontrado Evento"
+                    End If
+                End If
+
             End If
             DataGridView1.Refresh()
             contadorNotas = contadorNotas + 1

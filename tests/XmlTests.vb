@@ -175,20 +175,23 @@ Public Class XmlTests
         g.Close()
     End Sub
 
-    ' Issue 24: a cancelled note whose XML is already in the month folder takes its cancellation event along.
+    ' Issue 24: a cancelled note takes its cancellation event along, its XML already in the month folder (101) or
+    ' copied now (102).
     <Fact>
     Sub GerenciarXML_nota_cancelada_copia_o_evento()
         Preparar("")
         Nota(101, "100")
+        Nota(102, "100")
         Executar(D & "/Loja.mdb", "update fatura set flag = 'C'")
         Dim aut = Path.Combine(D, "RespostasDanfe", "Autorizadas"), mesXml = Path.Combine(D, "NFC-e", "XML", MesPasta)
-        Dim evento = "110111" & Chave(101) & "01-proceventoNFE.xml"
-        File.WriteAllText(Path.Combine(aut, evento), "<procEventoNFe/>")
+        For Each n In {101, 102}
+            File.WriteAllText(Path.Combine(aut, "110111" & Chave(n) & "01-proceventoNFE.xml"), "<procEventoNFe/>")
+        Next
         Directory.CreateDirectory(mesXml)
         File.Copy(Path.Combine(aut, Chave(101) & "-nfe.xml"), Path.Combine(mesXml, Chave(101) & "-nfe.xml"))
         Dim g = Abrir(Of GerenciarXML)()
-        Assert.Equal({"OK - Evento de cancelamento"}, Xml(g))
-        Assert.True(File.Exists(Path.Combine(mesXml, evento)))
+        Assert.Equal({"OK - Evento de cancelamento", "OK - Evento de cancelamento"}, Xml(g))
+        Assert.Equal(2, Directory.GetFiles(mesXml, "110111*").Length)
         g.Close()
     End Sub
 
