@@ -8,8 +8,8 @@ Public Class Email
 
 
     ''' <summary>
-    ''' Mailmsg is a field, disposed with its attachment once the send is tried, so each instance
-    ''' sends one message. An empty subject returns before anything is added.
+    ''' Mailmsg is a field, disposed with its attachment once the send is tried, so callers make a
+    ''' new Email for each message. An empty subject returns before anything is added.
     ''' </summary>
     Public Function EnviaEmail(ByVal Destino As String, ByVal Assunto As String, ByVal Mensagem As String,
                                ByVal Anexo As String, ByVal AnexoPDF As String, ByVal Docto As String)
