@@ -10,7 +10,7 @@ Public Class GerenciarXML
     Dim oempresas As New BLL.Empresa
     Private empresas As New Model.Empresa
     ''' <summary>
-    ''' Set once on load to the previous month; the PDF file name uses these values.
+    ''' Set once on load to the previous month, the period Data1 and Data2 start with.
     ''' </summary>
     Dim mes, ano As Integer
 
@@ -72,24 +72,24 @@ Public Class GerenciarXML
                     Else
                         DataGridView1.Rows(i.index).Cells("XML").Value = "OK"
                     End If
-                    ' The cancellation event is only looked for in this branch, when the invoice
-                    ' XML was already in the monthly folder.
-                    If DataGridView1.Rows(i.index).Cells("situação").Value.ToString = "C" Then
-                        If File.Exists(pathEvento & "\110111" & chave & "01-proceventoNFE.xml") Then
-                            ' Copies only when the file is absent, because File.Copy without
-                            ' overwrite throws if the destination exists, and a second run would
-                            ' find it there.
-                            If File.Exists(tempPathXML & "\110111" & chave & "01-proceventoNFE.xml") Then
-                            Else
-                                File.Copy(pathEvento & "\110111" & chave & "01-proceventoNFE.xml", tempPathXML & "\110111" & chave & "01-proceventoNFE.xml")
-                            End If
-                            DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " - Evento de cancelamento"
-                        Else
-                            DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " -Não encontrado Evento"
-                        End If
-                    End If
-
                 End If
+                ' The cancellation event is looked for once the invoice XML is checked, whether it was
+                ' copied now or already in the monthly folder.
+                If DataGridView1.Rows(i.index).Cells("situação").Value.ToString = "C" Then
+                    If File.Exists(pathEvento & "\110111" & chave & "01-proceventoNFE.xml") Then
+                        ' Copies only when the file is absent, because File.Copy without
+                        ' overwrite throws if the destination exists, and a second run would
+                        ' find it there.
+                        If File.Exists(tempPathXML & "\110111" & chave & "01-proceventoNFE.xml") Then
+                        Else
+                            File.Copy(pathEvento & "\110111" & chave & "01-proceventoNFE.xml", tempPathXML & "\110111" & chave & "01-proceventoNFE.xml")
+                        End If
+                        DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " - Evento de cancelamento"
+                    Else
+                        DataGridView1.Rows(i.index).Cells("XML").Value = DataGridView1.Rows(i.index).Cells("XML").Value & " -Não encontrado Evento"
+                    End If
+                End If
+
             End If
             DataGridView1.Refresh()
             contadorNotas = contadorNotas + 1
@@ -199,7 +199,7 @@ Public Class GerenciarXML
         page.AddCB_MM(9, New RepString(fpdob, Produto))
         Produto = "Fone: " & Trim(empresa.Fone)
         If Not IsDBNull(empresa.EndEntrega) Then
-            page.AddCB_MM(12, New RepString(fpdob, " e-mail: " & Trim(empresa.EndEntrega)))
+            page.AddCB_MM(12, New RepString(fpdob, Produto & " e-mail: " & Trim(empresa.EndEntrega)))
         End If
         page.AddLT_MM(190, ydel, New RepString(fpdob, TimeOfDay))
         page.AddLT_MM(190, ydel + 5, New RepString(fpdob, Today))
@@ -311,9 +311,8 @@ Public Class GerenciarXML
         page.AddCB_MM(18, 292, New RepString(fpdob, "Pedido: ABA"))
         Dim NomeArquivo As String
         Try
-            ' The name takes mes and ano from the load step, not from Data1, so changing the
-            ' period on screen does not change the file name.
-            NomeArquivo = App_Path() & "\NFC-e\XML\ListaFatura-" & Format(mes, "00") & "-" & ano & ".pdf"
+            ' The name takes the month of Data1, as verificar's month folder does.
+            NomeArquivo = App_Path() & "\NFC-e\XML\ListaFatura-" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & ".pdf"
             report.Save(NomeArquivo)
             System.Diagnostics.Process.Start(NomeArquivo)
 
@@ -429,6 +428,8 @@ Public Class GerenciarXML
         ' PathResposta must be set here, before verificar looks for authorized XMLs in it.
         ArquivoIniACBR = PathAcBrNfeMonitor & "\ACBrMonitor.ini"
         PathResposta = PathAcBrNfeMonitor & "\RespostasDanfe\Autorizadas"
+        ' verificar looks for the cancellation events in the same answer folder.
+        pathEvento = PathResposta
 
         ' This is the previous month. In January mes drops to 0, so it wraps to 12 and ano goes
         ' back one year.
@@ -472,7 +473,7 @@ Public Class GerenciarXML
 
     ''' <summary>
     ''' Works only on selected rows and copies their authorized XML into the monthly folder under
-    ''' PastaSistema. File.Copy throws if the file is already there.
+    ''' PastaSistema, over a copy already there.
     ''' </summary>
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
         If DataGridView1.RowCount = 0 Then
@@ -487,6 +488,7 @@ Public Class GerenciarXML
         Cursor = Cursors.WaitCursor
         tempPathXML = PastaSistema & "\Nfe\XML\" & Format(Month(Data1.Value), "00") & "-" & Year(Data1.Value) & "\"
         Directory.CreateDirectory(tempPathXML)
+        empresas = oempresas.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
 
         ' Builds a fixed-position text record. Field widths come from Mid limits and Space
         ' padding, so changing one length moves every field after it.
@@ -533,7 +535,7 @@ Public Class GerenciarXML
                         DataGridView1.Rows(i.index).Cells("XML").Value = "XML não autorizado"
                         DataGridView1.Rows(i.index).DefaultCellStyle.BackColor = Color.Red
                     Else
-                        System.IO.File.Copy(PathResposta & "\" & chave & "-nfe.xml", tempPathXML & "\" & chave & "-nfe.xml")
+                        System.IO.File.Copy(PathResposta & "\" & chave & "-nfe.xml", tempPathXML & "\" & chave & "-nfe.xml", True)
                         DataGridView1.Rows(i.index).Cells("XML").Value = "OK"
                         ws_NOTFIS = ws_NOTFIS & "313"
                         ws_NOTFIS = ws_NOTFIS & Space(15)
