@@ -172,8 +172,9 @@ Public Class frmFormasPagtoDireto
         Dim soma As Decimal = 0
 
         For Each Li As DataGridViewRow In dgvFormasPagto_Direto.Rows
-            ' Every cell in column 1 is added, so each one must hold text that converts to a
-            ' number.
+            ' Every cell in column 1 is added; one left empty or with text that is not a number
+            ' goes back to "0,00".
+            If Not IsNumeric(Li.Cells(1).Value) Then Li.Cells(1).Value = "0,00"
             soma += dgvFormasPagto_Direto.Rows(Li.Index).Cells(1).Value
         Next
         ' With a comma-decimal culture, 1234.5 shows as "1.234,50".
@@ -200,7 +201,8 @@ Public Class frmFormasPagtoDireto
                 Return
             End If
 
-            Call InserePedidosNoCaixa()
+            ' When nothing or not all was recorded, the form stays open (Esc leaves it).
+            If Not InserePedidosNoCaixa() Then Return
 
             ' Atualiza Pedido Auto
             If Fu_le_Meuini("caixa", "TempoAtualizaPedAuto", 10).Trim <> "" Then
@@ -312,11 +314,13 @@ Public Class frmFormasPagtoDireto
     ''' <summary>
     ''' Insere os Pedidos lançado no Caixa
     ''' </summary>
+    ''' <returns>False when a payment method was not found or an entry was not written</returns>
     ''' <remarks></remarks>
-    Private Sub InserePedidosNoCaixa()
+    Private Function InserePedidosNoCaixa() As Boolean
         Dim FormaPagamento As New List(Of String)
         Dim Valor As New List(Of Decimal)
         Dim obs As String = ""
+        Dim Gravado As Boolean = True
 
         For Each Ln As DataGridViewRow In dgvFormasPagto_Direto.Rows
             ' Rows holding "0,00" or "0" are skipped, so only methods with an amount are written.
@@ -352,17 +356,17 @@ Public Class frmFormasPagtoDireto
                 ElseIf Ln.Cells(0).Value = "DEPOSITO" Or Ln.Cells(0).Value = "DEPÓSITO" Then
                     FormaPagamento.Add("DEP")
                     Valor.Add(Ln.Cells(1).Value)
-                    Cheque_SAT = Ln.Cells(1).Value
+                    Deposito_SAT = Ln.Cells(1).Value
                     obs = obs & "DEPOSITO R$ " & Ln.Cells(1).Value & ""
                 ElseIf Ln.Cells(0).Value = "TRANSFERÊNCIA" Then
                     FormaPagamento.Add("TRF")
                     Valor.Add(Ln.Cells(1).Value)
-                    Cheque_SAT = Ln.Cells(1).Value
+                    Transferencia_SAT = Ln.Cells(1).Value
                     obs = obs & "TRANSFERÊNCIA R$ " & Ln.Cells(1).Value & ""
                 ElseIf Ln.Cells(0).Value = "OUTROS" Then
                     FormaPagamento.Add("OUTROS")
                     Valor.Add(Ln.Cells(1).Value)
-                    Cheque_SAT = Ln.Cells(1).Value
+                    Outros_SAT = Ln.Cells(1).Value
                     obs = obs & "OUTROS R$ " & Ln.Cells(1).Value & ""
                 End If
                 ' These always take the first non-zero row in grid order. With DINHEIRO and PIX
@@ -386,20 +390,24 @@ Public Class frmFormasPagtoDireto
                 Else
                     MsgBox("Verificar cadastro da Forma de pagamento em 'FormaPagto'", MsgBoxStyle.Critical)
                 End If
+                MyDR.Close()
 
             Catch ex As Exception
                 MsgBox("Erro Inserindo Pedidos no Caixa. " & ex.Message)
             End Try
         Next
+        ' A code whose lookup found no row would shift the pairing below: nothing is recorded.
+        If DescFormaPagto.Count < FormaPagamento.Count Then Return False
 
         ' Verifica se pedido já pago (já lançado no caixa)
         If VerificaSeJaExistePedidoCaixa(UltimoPedido) = True Then
-            Return
+            Return True
         End If
 
         ' Each code in FormaPagamento adds one entry to Valor and, when its lookup finds a row,
         ' one to DescFormaPagto. Valor(indice) is paired with DescFormaPagto(indice) by position,
         ' so the two lists must keep the same order.
+
         Dim Tot1 As Integer = DescFormaPagto.Count - 1
         For indice As Integer = 0 To Tot1
             ' Busca último lançamento (dentro do for para sair sempre registro com 1 a mais)
@@ -488,13 +496,15 @@ Public Class frmFormasPagtoDireto
 
             Catch ex As Exception
                 MsgBox("Erro Ao Gravar Lançamento No Caixa: " & ex.Message, MsgBoxStyle.Critical, "Erro")
+                Gravado = False
 
             End Try
         Next
         ' Contador is reset so the next order reads a new maximum.
         Contador = 0
 
-    End Sub
+        Return Gravado
+    End Function
 
     ''' <summary>
     ''' Verifica se o pedido já foi incluído no Caixa para não duplicar lançamentos
@@ -515,7 +525,9 @@ Public Class frmFormasPagtoDireto
             MyDR = cmd.ExecuteReader
             If MyDR.Read Then
                 PedIncluidoNoCaixa = True
-                ' On a match, Exit Try skips the Close below.
+                ' On a match, Exit Try skips the Close below, so reader and connection close here.
+                MyDR.Close()
+                Conexao.Close()
                 Exit Try
             End If
             If Conexao.State = ConnectionState.Open Then Conexao.Close()

@@ -179,4 +179,73 @@ Public Class RecebimentoTests
         Assert.Equal("0 0 1", Sel("Loja", "select count(*)||' '||(select status from pedidos)||' '||(select count(*) from movimento) from caixa"))
         caixa.Close()
     End Sub
+
+    ' Order 30 of 12,50 taken by the CF-e button to the payment dialog, where acao acts; the CPF is skipped.
+    Private Function PagarDireto(sql As String, acao As Action(Of frmFormasPagtoDireto)) As Global.Caixa.Caixa
+        Dim caixa = Iniciar("", Pedido(30, 1, "12.5") & "insert into itenspedido (número, item, produto, qte, valor) values (30, 1, 'P1', 1, 12.5);" &
+            "insert into produtos (estoque_codigo, NCM, SitTributária) values ('P1', '12345678', '102');" & sql)
+        Executar(Path.Combine(Pasta, "NFe01.mdb"), "insert into sittributaria (natureza, pessoa, sittributaria, cfop, compoeTotal, estado, operacaoPropria, permiteIcms) values ('SAT', 'F', '102', '5102', 1, 'SP', 1, 1)")
+        WritePrivateProfileString("Caixa", "NFCe", "S", ArquivoIni)
+        Quando(Of frmFormasPagtoDireto)(acao)
+        Quando(Of FrmCPF)(Sub(f) f.cmdCancelar.PerformClick())
+        caixa.cmdCFe.PerformClick()
+        Return caixa
+    End Function
+
+    Private Const FP = "dgvFormasPagto_Direto_KeyDown", Lancado = "select group_concat(recebimento||' '||valor, '|') from caixa"
+
+    <Fact>
+    Sub FormasPagtoDireto_forma_sem_cadastro_nao_lanca_outra_no_lugar()
+        Dim caixa = PagarDireto("delete from formapagto where tipo = 'DIN'", Sub(f)
+            f.dgvFormasPagto_Direto.Rows(0).Cells(1).Value = "10,00"
+            f.dgvFormasPagto_Direto.Rows(4).Cells(1).Value = "2,50"
+            Tecla(f, Keys.Enter, FP)
+            Tecla(f, Keys.Escape, FP)
+        End Sub)
+        Assert.Contains("Verificar cadastro da Forma de pagamento em 'FormaPagto'", Mensagens)
+        Assert.Equal("", Sel("Loja", Lancado))  ' not PIX 10
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub FormasPagtoDireto_falha_ao_gravar_fica_aberto_e_Enter_grava_de_novo()
+        Dim aberto As Boolean
+        Dim caixa = PagarDireto("create trigger cheio before insert on caixa begin select raise(abort, 'disco cheio'); end", Sub(f)
+            Tecla(f, Keys.Enter, FP)
+            aberto = f.Visible
+            Executar(Path.Combine(Pasta, "Loja.mdb"), "drop trigger cheio")
+            Tecla(f, Keys.Enter, FP)
+        End Sub)
+        Assert.Contains(Mensagens, Function(m) m.StartsWith("Erro Ao Gravar Lançamento No Caixa"))
+        Assert.True(aberto)
+        Assert.Equal("DINHEIRO 12.5", Sel("Loja", Lancado))
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub FormasPagtoDireto_valor_que_nao_e_numero_volta_a_zero()
+        Dim caixa = PagarDireto("", Sub(f)
+            Dim g = f.dgvFormasPagto_Direto
+            g.CurrentCell = g.Rows(4).Cells(1)
+            g.BeginEdit(True)
+            g.EditingControl.Text = "abc"
+            g.EndEdit()
+            Tecla(f, Keys.Enter, FP)
+        End Sub)
+        Assert.Equal("DINHEIRO 12.5", Sel("Loja", Lancado))
+        caixa.Close()
+    End Sub
+
+    <Fact>
+    Sub FormasPagtoDireto_deposito_nao_toma_o_valor_do_cheque()
+        Dim caixa = PagarDireto("", Sub(f)
+            f.dgvFormasPagto_Direto.Rows(0).Cells(1).Value = "0,00"
+            f.dgvFormasPagto_Direto.Rows(3).Cells(1).Value = "10,00"
+            f.dgvFormasPagto_Direto.Rows(5).Cells(1).Value = "2,50"
+            Tecla(f, Keys.Enter, FP)
+        End Sub)
+        Assert.Equal("CHEQUE 10|DEPOSITO 2.5", Sel("Loja", Lancado))
+        Assert.Equal(10D, Cheque_SAT)
+        caixa.Close()
+    End Sub
 End Class

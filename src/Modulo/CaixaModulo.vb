@@ -27,7 +27,7 @@ Module CaixaModulo
     Public ws_totalimposto, ws_DescontoTotal, PercCofins, ws_percRPA As Decimal
     Public Tipo, idDest, indFinal, IndIEDest, indPres, Obs, ws_ObsIcmsRed As String
     Public ws_DataEmissão, ws_DataSaída As Date
-    Public CartaoCredito_SAT, CartaoDebito_SAT, Cheque_SAT, Dinheiro_SAT, PIX_SAT, ValorPagtoSat As Decimal
+    Public CartaoCredito_SAT, CartaoDebito_SAT, Cheque_SAT, Dinheiro_SAT, PIX_SAT, Deposito_SAT, Transferencia_SAT, Outros_SAT, ValorPagtoSat As Decimal
     Public FormaPagtoSAT As String
 
     Public baixaNoPedido, Regime_Simples As Boolean
