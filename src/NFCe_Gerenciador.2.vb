@@ -31,8 +31,14 @@ Partial Public Class NFCe_Gerenciador
         MeuLog.log("NFE.CriarNFe(" & App_Path() & "nfe\" & ws_Nota & ".txt)", PathEntNfe)
 
         System.Threading.Thread.Sleep(1000)
-        ' This blocks the UI thread, and nothing but the response file appearing ends the wait.
-        Do While Dir(PathSaiNfe) = "" : Threading.Thread.Sleep(1000) : Loop
+        ' This blocks the UI thread until the response file appears; after about 100 seconds without
+        ' one it gives up, and the step fails with the monitor named as the reason.
+        Contador = 0
+        Do While Dir(PathSaiNfe) = ""
+            Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
+        Loop
         Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
 
         txtMensagens.Text = txtMensagens.Text & " - Criando NFC-e no sefaz..." & vbCrLf
@@ -102,9 +108,14 @@ Partial Public Class NFCe_Gerenciador
         Call LimparLog2.logEvento(PathSaiNfe)
         ' ws_chave must already hold the key here, because the file signed is
         ' PathLogs\<chave>-nfe.xml.
-        MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
 
-        Do While Dir(PathSaiNfe) = "" : Threading.Thread.Sleep(1000) : Loop
+        Contador = 0
+        Do While Dir(PathSaiNfe) = ""
+            Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
+        Loop
         Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
 
         If ws_ok = False Then
@@ -128,10 +139,15 @@ Partial Public Class NFCe_Gerenciador
         ws_ok = False
 
         Call LimparLog2.logEvento(PathSaiNfe)
-        MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
 
         ' ler arquivo de log
-        Do While Dir(PathSaiNfe) = "" : Threading.Thread.Sleep(1000) : Loop
+        Contador = 0
+        Do While Dir(PathSaiNfe) = ""
+            Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
+        Loop
         Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
 
         ' A failed validation is only reported here. The flow still goes on to send.
@@ -187,7 +203,12 @@ Partial Public Class NFCe_Gerenciador
         MeuLog.log("NFE.EnviarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml,1,1,0,1,1)", PathEntNfe)
 
         ' ler arquivo de log
-        Do While Dir(PathSaiNfe) = "" : Threading.Thread.Sleep(2000) : Loop
+        Contador = 0
+        Do While Dir(PathSaiNfe) = ""
+            Threading.Thread.Sleep(2000)
+            Contador = Contador + 1
+            If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
+        Loop
         ' Only six characters starting at the third are passed, so "0012345678" becomes "123456".
         Call LerLog_NFCe.log(Mid(ws_Nota, 3, 6), PathSaiNfe)
 
@@ -204,7 +225,9 @@ Partial Public Class NFCe_Gerenciador
             txtMensagens.Text = txtMensagens.Text & " - Atualizando Informações em Fatura(Rejeitada)...." & vbCrLf
             MeuLogObs2.log(Now & " - Atualizando Informações em Fatura(Rejeitada)....", App_Path() & "LOGCaixa.dat")
 
-            ' A new connection replaces the shared one before the rejection is stored.
+            ' The shared connection is closed and a new one replaces it before the rejection is
+            ' stored.
+            Conexao.Close()
             Conexao = New OleDb.OleDbConnection(ConnectionString)
 
             'Gravar os dados na Tabela Fatura(Rejeitada)
@@ -278,6 +301,7 @@ Partial Public Class NFCe_Gerenciador
             ' The support e-mail is sent only after both updates have been tried, whether or not
             ' they succeeded.
             sendemail.EnviaEmail("suporte@empresa.example", Empresa.Fantasia & " - NFC-e com erro", "NFC-e " & Fatura.Número & " com erro: <br><br>" & vbCrLf & vbCrLf & Xmotivo, "", "", "")
+            Conexao.Close()
             Exit Sub
 
         End If
@@ -294,6 +318,7 @@ Partial Public Class NFCe_Gerenciador
 
         MeuLogObs2.log(Now & " - Atualizando Informações em Fatura....", App_Path() & "LOGCaixa.dat")
 
+        Conexao.Close()
         Conexao = New OleDb.OleDbConnection(ConnectionString)
 
         'Gravar os dados na Tabela Fatura
@@ -319,6 +344,7 @@ Partial Public Class NFCe_Gerenciador
             txtMensagens.Text = txtMensagens.Text & " - Atualizando informações em fatura..." & vbCrLf
         Catch ex As Exception
             txtMensagens.Text = txtMensagens.Text & " - Erro atualizando informações em Fatura: " & Err.Description & vbCrLf
+            MsgBox("Erro: " & Err.Description)
             MeuLogObs2.log(Now & " - Erro Atualizando Informações em Fatura: " & Err.Description, App_Path() & "LOGCaixa.dat")
 
         End Try
@@ -330,13 +356,14 @@ Partial Public Class NFCe_Gerenciador
             cmd = New OleDb.OleDbCommand(MySql, Conexao)
             cmd.Parameters.AddWithValue("@CPF", TextoSql(ws_cpf))
             cmd.Parameters.AddWithValue("@chave", TextoSql(ws_chave) & " ")
-            cmd.Parameters.AddWithValue("@Motivo", TextoSql(Xmotivo))
+            cmd.Parameters.AddWithValue("@Motivo", TextoSql(Mid(Xmotivo, 1, 50)))
             cmd.Parameters.AddWithValue("@numnota", TextoSql(ws_Nota))
             cmd.Parameters.AddWithValue("@faturaemissão", TextoSql(Mid(Fatura.Emissão, 1, 10)))
             cmd.Parameters.AddWithValue("@número", ListadePedidos.Item(0).número)
             cmd.ExecuteNonQuery()
 
         Catch ex As Exception
+            MsgBox("Erro: " & Err.Description)
             MeuLogObs2.log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
         End Try
 
@@ -372,7 +399,7 @@ Partial Public Class NFCe_Gerenciador
 
         txtMensagens.Text = ""
 
-        ' The connection is closed only on this successful path.
+        ' The connection is closed here as on the rejection path.
         Conexao.Close()
 
     End Sub

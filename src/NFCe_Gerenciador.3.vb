@@ -22,9 +22,12 @@ Partial Public Class NFCe_Gerenciador
         ' the polling.
         Sleep(2000)
 
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
 
             Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
 
         Loop
 
@@ -89,11 +92,14 @@ Partial Public Class NFCe_Gerenciador
         End If
 
 
-        ' Polls once a second with no upper limit; if no reply file ever appears, this method does
-        ' not return.
+        ' Polls once a second and gives up after about 100 seconds without a reply file; the read
+        ' below then reports the missing file.
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
 
             Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
 
         Loop
 
@@ -123,8 +129,8 @@ Partial Public Class NFCe_Gerenciador
 
         End If
 
-        ' Only "N" (trimmed, any case) turns printing off, and since the authorized-XML copy is
-        ' called inside this block, that setting also skips archiving the XML.
+        ' Only "N" (trimmed, any case) turns printing off. The authorized XML is archived either
+        ' way: ProcessarNotaACBR copies it before calling this, and the copy below repeats it.
         If UCase(Trim(Fu_le_Meuini("Caixa", "ImprimirDanfe", 3))) <> "N" Then
             txtMensagens.Text = txtMensagens.Text & " - Imprimindo Danfe..." & vbCrLf
             MeuLogObs2.log(Now & " - Imprimindo Danfe...", App_Path() & "LOGCaixa.dat")
@@ -142,12 +148,14 @@ Partial Public Class NFCe_Gerenciador
 
                 MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml," & StrImpressoraCupom & "," & NumeroCupomVias & ",,,,,1)", PathEntNfe)
             Else
-                MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+                MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
             End If
 
             Sleep(2000)
             Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                 Sleep(1000)
+                Contador = Contador + 1
+                If Contador > 100 Then Exit Do
             Loop
 
 

@@ -10,7 +10,7 @@ Partial Public Class NFCe_Gerenciador
         Dim ws_el As Integer
         Dim ws_totalNotaItem, ws_ValorProduto As Decimal
         Dim ws_indPag As String
-        Dim ide_finNFe As Integer
+        Dim ide_finNFe As Integer = 1
         Dim ws_Descrição As String
         Dim ws_ImpostoFederal As Decimal
         Dim dest_Fone As String
@@ -46,12 +46,12 @@ Partial Public Class NFCe_Gerenciador
             If ListaItensNota Is Nothing Then
                 MsgBox("Erro Durante Leitura dos Itens da Nota.")
             Else
-                ' With no state on the invoice, Estado keeps whatever it held before, and later
-                ' reads of its rates use that.
-                If IsDBNull(Fatura.Estado) Then
+                ' With no state on the invoice, or one that estados lacks, the export stops here and
+                ' writes no file.
+                If IsDBNull(Fatura.Estado) Then Estado = Nothing Else Estado = oEstados.ConsultarEstadoPorsigla(Fatura.Estado)
+                If Estado Is Nothing Then
                     MsgBox("Verificar Estado do cliente no endereço.", MsgBoxStyle.Critical)
-                Else
-                    Estado = oEstados.ConsultarEstadoPorsigla(Fatura.Estado)
+                    Exit Function
                 End If
                 WS_Opção = ""
                 ' A blank SerieNfe means series 1; a non-numeric value makes CInt throw.
@@ -121,11 +121,12 @@ Partial Public Class NFCe_Gerenciador
                 ws_linha = ws_linha & "serie=" & ws_SerieNfe & vbCrLf
                 ws_linha = ws_linha & "Emissao=" & Now() & vbCrLf
                 ws_linha = ws_linha & "dhEmi=" & Now() & vbCrLf
-                ' The exit date is always Today. With Horasaida = S and AtrasarDuasHorasNaSaida =
-                ' S, only the time is moved back two hours.
+                ' The exit is the current date and time. With Horasaida = S and
+                ' AtrasarDuasHorasNaSaida = S it is moved back two hours, to the day before when
+                ' that crosses midnight.
                 If Fu_le_Meuini("NotaFiscal", "Horasaida", 3) = "S" Then
                     If Fu_le_Meuini("NotaFiscal", "AtrasarDuasHorasNaSaida", 3).Trim.ToUpper = "S" Then
-                        ws_linha = ws_linha & "Saida=" & Today() & " " & TimeOfDay.AddHours(-2) & vbCrLf
+                        ws_linha = ws_linha & "Saida=" & Now.AddHours(-2).ToString("G") & vbCrLf
                     Else
                         ws_linha = ws_linha & "Saida=" & Today() & " " & TimeOfDay & vbCrLf
                     End If
@@ -368,6 +369,7 @@ Partial Public Class NFCe_Gerenciador
                     End If
                     If UCase(Trim(Fu_le_Meuini("NotaFiscal", "cest", 3))) = "N" Then
                         Produto.cest = ""
+                        ListaItensNota(item).CEST = ""
                     End If
                     ws_linha = ws_linha & "[Produto" & Format(item + 1, "000") & "]" & vbCrLf
                     ws_linha = ws_linha & "cProd=" & ws_ProdCod & vbCrLf
@@ -699,7 +701,7 @@ Partial Public Class NFCe_Gerenciador
                         ws_linha = ws_linha & "cClassTrib =000001" & vbCrLf
                         ws_linha = ws_linha & vbCrLf
                         ws_linha = ws_linha & "[gIBSCBS" & Format(item + 1, "000") & "]" & vbCrLf
-                        ws_linha = ws_linha & "vBC=" & FormatNumber(ListaItensNota(item).Total, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault) & vbCrLf
+                        ws_linha = ws_linha & "vBC=" & TrocaPontoVirgula(Format(ListaItensNota(item).Total, "0.00")) & vbCrLf
                         ws_linha = ws_linha & "vIBS=" & FormatNumber(ListaItensNota(item).IBSUF_vIBSUF, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault) & vbCrLf
                         ws_linha = ws_linha & vbCrLf
                         ws_linha = ws_linha & "[gIBSUF" & Format(item + 1, "000") & "]" & vbCrLf
@@ -764,7 +766,7 @@ Partial Public Class NFCe_Gerenciador
                 ws_linha = ws_linha & "vOutro=" & Format(Fatura.Despesa, "0.00") & vbCrLf
                 ws_linha = ws_linha & "vFCPST=" & Format(Fatura.vFCPST, "0.00") & vbCrLf
                 ws_linha = ws_linha & "vFCPSTRet=" & Format(Fatura.vFCPSTRet, "0.00") & vbCrLf
-                ws_linha = ws_linha & "vNF=" & FormatNumber(Fatura.TotalNota, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault) & vbCrLf
+                ws_linha = ws_linha & "vNF=" & TrocaPontoVirgula(Format(Fatura.TotalNota, "0.00")) & vbCrLf
                 ws_linha = ws_linha & "vTotTrib=" & Trim(Format(Fatura.vTotTrib, "0.00")) & vbCrLf
                 ' ZerarCest = S forces the destination FCP and origin ICMS totals to zero, ahead
                 ' of the destination checks.
@@ -913,7 +915,7 @@ Partial Public Class NFCe_Gerenciador
                 Else
 
                     For ws_pag As Integer = 0 To caixax.Count - 1
-                        ws_linha = ws_linha & "[PAG00" & ws_pag + 1 & "]" & vbCrLf
+                        ws_linha = ws_linha & "[PAG" & Format(ws_pag + 1, "000") & "]" & vbCrLf
                         ' The payment kind is compared in upper case. A kind not listed is sent as
                         ' tpag 01 with its value. For cards, tBand is the first two characters of
                         ' Credenciadora and cAut is the stored authorization.

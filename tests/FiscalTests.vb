@@ -160,6 +160,84 @@ Public Class FiscalTests
         Assert.Equal("|Pagamentos (20.00) não cobrem o total da NFC-e (30", Sel("Loja", "select ifnull(chave, '')||'|'||Motivo from pedidos where número = 10"))
         caixa.Close()
     End Sub
+    ' The note's file for the monitor: finNFe 1 (normal note), and a total of 1000 or more written like the other totals.
+    <Fact>
+    Sub NFCe_arquivo_da_nota_tem_finalidade_normal_e_total_sem_milhar()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Dim arquivo = Path.Combine(Pasta, "NFE", "00000001.txt")
+        Try
+            caixa = Iniciar(NFCe & Mon, "", "update pedidos set valor = 1234.5; insert into itenspedido (número, item, produto, descrição, qte, valor, desconto) values (10, 1, 'P1', 'CANETA', 2, 617.25, 0);" &
+                            $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 1234.5)")
+            File.Delete(arquivo)
+            Quando(Of FrmCPF)(Sub(f) f.cmdOK.PerformClick())
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Dim linhas = File.ReadAllLines(arquivo)
+        Assert.Contains("finNFe=1", linhas)
+        Assert.Contains("vNF=1234.50", linhas)
+        caixa.Close()
+    End Sub
+
+    ' A note whose state (the company's, for a buyer with no address) is blank: the state is asked for and nothing is sent.
+    <Fact>
+    Sub NFCe_sem_estado_pede_o_estado_e_nao_gera_arquivo()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Dim arquivo = Path.Combine(Pasta, "NFE", "00000001.txt")
+        Try
+            caixa = Iniciar(NFCe & Mon, "", Item & $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            Executar(Path.Combine(Pasta, "Empresa.mdb"), "update empresa set Estado = ''")
+            File.Delete(arquivo)
+            Mensagens.Clear()
+            Quando(Of FrmCPF)(Sub(f) f.cmdOK.PerformClick())
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Equal({"Verificar Estado do cliente no endereço."}, Mensagens)
+        Assert.False(File.Exists(arquivo))
+        Assert.Equal("", Sel("Loja", "select ifnull(cupom, '')||'' from pedidos where número = 10"))
+        caixa.Close()
+    End Sub
+
+    ' The monitor stopped before the note: the wait for its answer gives up (about 100 s) and says why.
+    <Fact>
+    Sub NFCe_monitor_parado_desiste_e_grava_o_motivo()
+        Dim caixa = Iniciar(NFCe & Mon, "", Item & $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+        Parar()
+        Mensagens.Clear()
+        Quando(Of FrmCPF)(Sub(f) f.cmdOK.PerformClick())
+        Tecla(caixa, Keys.F11)
+        Assert.Equal({"Arquivo não existe", "Monitor ACBR Não esta Ativo"}, Mensagens)
+        Assert.Equal("Monitor ACBR Não esta Ativo", Sel("Loja", "select Motivo from pedidos where número = 10"))
+        caixa.Close()
+    End Sub
+
+    ' The monitor stops once the note is authorized (at the print question): the DANFE wait gives up (about 100 s).
+    <Fact>
+    Sub NFCe_DANFE_sem_resposta_do_monitor_desiste()
+        Dim caixa As Global.Caixa.Caixa = Nothing
+        Try
+            caixa = Iniciar("ImprimirDanfe=N" & vbLf & NFCe & Mon, "PerguntarImprimir=S", Item & $"insert into caixa (lançamento, data, recebimento, documento, pedidos, valor) values (1, '{Hoje}', 'DINHEIRO', 10, 10, 30)")
+            Mensagens.Clear()
+            Respostas("Deseja imprimir NFC-e ?") = DialogResult.None  ' kept open for the stop below
+            Quando(Of FrmCPF)(Sub(f) f.cmdOK.PerformClick())
+            Quando(Of Form)(Sub(f)
+                                Parar()
+                                f.DialogResult = DialogResult.Yes
+                            End Sub, "MessageBoxForm")
+            Tecla(caixa, Keys.F11)
+        Finally
+            Parar()
+        End Try
+        Assert.Equal("Arquivo não existe", Mensagens.Last())
+        Dim chave = Sel("Loja", "select chave from fatura")
+        Assert.Equal("1", Sel("Loja", "select cupom||'' from pedidos where número = 10"))
+        Assert.True(File.Exists(Path.Combine(Pasta, "NFC-e", "Xml", Today.ToString("MM-yyyy"), chave & "-nfe.xml")))  ' archived without printing
+        caixa.Close()
+    End Sub
+
     ' F12: the monitor is told to close and is started again through Shell.
     <Fact>
     Sub F12_reinicia_o_monitor()
