@@ -1,15 +1,11 @@
 Public Class FrmSenha_ConfigSAT
 
-    ' The password is the [SAT] SenhaConfig key of estoque.ini; a missing key is written with the
-    ' first password, "SenhaNova".
+    ' The password is the [SAT] SenhaConfig key of estoque.ini, written with the first password at
+    ' start (Carrega_Dados_do_EstoqueIni) while missing. With the key empty no password is accepted.
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Dim SenhaConfig As String = Fu_le_Meuini("SAT", "SenhaConfig", 50).Trim
-        If SenhaConfig = "" Then
-            WritePrivateProfileString("SAT", "SenhaConfig", "SenhaNova", ArquivoIni)
-            SenhaConfig = "SenhaNova"
-        End If
 
-        If txtdSenhaSAT.Text = SenhaConfig Then
+        If SenhaConfig <> "" And txtdSenhaSAT.Text = SenhaConfig Then
 
             ' The settings dialog is modal, so this form closes only after that dialog returns.
             My.Forms.frmConfigSAT.ShowDialog()

@@ -53,6 +53,11 @@ Public Class Utils
             SenhaSAT = "bema1234"
         End If
 
+        ' The password of the SAT settings dialog (FrmSenha_ConfigSAT), first "SenhaNova".
+        If Fu_le_Meuini("SAT", "SenhaConfig", 50) = vbNullString Then
+            WritePrivateProfileString("SAT", "SenhaConfig", "SenhaNova", ArquivoIni)
+        End If
+
         ' The value is read again in each branch. A value that matches none of the four names
         ' leaves FuncaoSAT as it already was.
         If Fu_le_Meuini("SAT", "ModuloSAT", 10) = "Bematech" Then
