@@ -96,7 +96,7 @@ Public Class DadosTests
         Assert.True(Ean13("7891000315507"))
         Assert.False(Ean13("7891000315508"))
     End Sub
-    ' Caixa.5: the payment dialog's values are written into caixa with the date as a short date text.
+    ' Caixa.VerificarRecebimento: the payment dialog's values are written into caixa with the date as a short date text.
     <Fact>
     Sub VerificarRecebimento_grava_data_em_texto_que_o_dia_acha()
         PrepararDados()
