@@ -580,11 +580,11 @@ Partial Public Class Caixa
         ws_ok = False
         Rejeição = False
         ws_função = "CriarEnviarCFe"
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
         MeuLog.log("SAT.CriarEnviarCFe(" & App_Path() & "\SAT\sat.ini)", PathEntNfe)
         ' The command for the monitor is written to PathEntNfe. This wait polls once a second and
         ' ends as soon as any file exists at PathSaiNfe, which is why that path is passed to
-        ' LimparLogSAT first.
+        ' LimparLog first.
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1 * 1000)
         End While
@@ -597,7 +597,7 @@ Partial Public Class Caixa
         End If
 
 
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
 
         ' ws_chave may or may not already end in ".xml". The file is looked for under
         ' PathCFe\vendas\, then a folder of the four-digit year and two-digit month, then "AD"
@@ -624,7 +624,7 @@ Partial Public Class Caixa
                 ws_ok = False
                 Rejeição = False
                 ws_função = "ImprimirExtratoVenda"
-                LimparLogSAT.logEvento(PathSaiNfe)
+                LimparLog.log(PathSaiNfe)
                 MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
                 Do While Dir(PathSaiNfe) = ""
                 Loop
@@ -639,7 +639,7 @@ Partial Public Class Caixa
                 MsgBox("Erro ao imprimir extrato, Arquivo SAT não localizado: " & NomeArquivoSat, MsgBoxStyle.Critical)
             End If
         End If
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
         'Copiar arquivo para pasta autorizadas
         Try
             If ws_chave.Contains(".xml") Then

@@ -566,7 +566,7 @@ Partial Public Class Caixa
         ws_ok = False
         Rejeição = False
         ws_função = "CriarEnviarCFe"
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
         MeuLog.log("SAT.CriarEnviarCFe(" & App_Path() & "\SAT\sat.ini)", PathEntNfe)
         ' The command reaches the ACBr Monitor by being written to PathEntNfe, and the answer
         ' appears as a file at PathSaiNfe. This loop has no timeout, so the form waits as long as
@@ -582,7 +582,7 @@ Partial Public Class Caixa
             LInhaLog = LInhaLog & Now & " SAT - Erro na emissão do pedido: " & Pedido & " erro: " & Xmotivo & vbCrLf
             Exit Function
         End If
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
         ' ACBr's copy lives under PathCFe\vendas\ in a yyyyMM folder, with AD before the key.
         ' ".xml" is added only when the key lacks it.
         If ws_chave.Contains(".xml") Then
@@ -612,7 +612,7 @@ Partial Public Class Caixa
                 ws_ok = False
                 Rejeição = False
                 ws_função = "ImprimirExtratoVenda"
-                LimparLogSAT.logEvento(PathSaiNfe)
+                LimparLog.log(PathSaiNfe)
                 MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
                 ' Same wait as for the emission, with no pause between checks and no timeout.
                 Do
@@ -628,7 +628,7 @@ Partial Public Class Caixa
             End If
         End If
 
-        LimparLogSAT.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
 
         Try
             If ws_chave.Contains(".xml") Then

@@ -78,7 +78,7 @@ Partial Public Class NFCe_Gerenciador
         ' The wait loop below ends as soon as any file exists at PathSaiNfe, so this call runs
         ' before the command is written; a reply left from an earlier command would end the wait
         ' at once.
-        LimparLog2.logEvento(PathSaiNfe)
+        LimparLog.log(PathSaiNfe)
         If Modelo = "55" Then
 
             Dim StrImpressoraCupom As String = Fu_le_Meuini("NotaFiscal", "ImpressoraCupom", 300).Trim
@@ -138,7 +138,7 @@ Partial Public Class NFCe_Gerenciador
             ' on LerLinha.LerLinhalog doing it.
             ws_ok = False
             Contador = 0
-            LimparLog2.logEvento(PathSaiNfe)
+            LimparLog.log(PathSaiNfe)
             If Modelo = "55" Then
                 Dim StrImpressoraCupom As String = Fu_le_Meuini("NotaFiscal", "ImpressoraCupom", 300).Trim
                 Dim NumeroCupomVias As Integer = 1
@@ -166,7 +166,7 @@ Partial Public Class NFCe_Gerenciador
             If ws_ok Then
                 MeuLogObs2.log(Now & " - Danfe Impresso.", App_Path() & "LOGCaixa.dat")
             End If
-            LimparLog2.logEvento(PathSaiNfe)
+            LimparLog.log(PathSaiNfe)
 
             Me.Refresh()
             CopiaXMLAutorizados()

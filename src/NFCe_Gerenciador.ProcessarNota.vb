@@ -26,7 +26,7 @@ Partial Public Class NFCe_Gerenciador
 
         ' The response file must be cleared before the command is written. Otherwise the wait
         ' below would find the previous response and read it at once.
-        Call LimparLog2.logEvento(PathSaiNfe)
+        Call LimparLog.log(PathSaiNfe)
         ws_função = "CriarSefaz"
         MeuLog.log("NFE.CriarNFe(" & App_Path() & "nfe\" & ws_Nota & ".txt)", PathEntNfe)
 
@@ -39,7 +39,7 @@ Partial Public Class NFCe_Gerenciador
             Contador = Contador + 1
             If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
         Loop
-        Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
+        Call LerLogACBR.log(ws_Nota, PathSaiNfe)
 
         txtMensagens.Text = txtMensagens.Text & " - Criando NFC-e no sefaz..." & vbCrLf
 
@@ -105,7 +105,7 @@ Partial Public Class NFCe_Gerenciador
         ' this step's success.
         ws_ok = False
 
-        Call LimparLog2.logEvento(PathSaiNfe)
+        Call LimparLog.log(PathSaiNfe)
         ' ws_chave must already hold the key here, because the file signed is
         ' PathLogs\<chave>-nfe.xml.
         MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
@@ -116,7 +116,7 @@ Partial Public Class NFCe_Gerenciador
             Contador = Contador + 1
             If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
         Loop
-        Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
+        Call LerLogACBR.log(ws_Nota, PathSaiNfe)
 
         If ws_ok = False Then
             Me.Cursor = Cursors.Default
@@ -138,7 +138,7 @@ Partial Public Class NFCe_Gerenciador
         txtMensagens.Text = txtMensagens.Text & " - Validando XML.." & vbCrLf
         ws_ok = False
 
-        Call LimparLog2.logEvento(PathSaiNfe)
+        Call LimparLog.log(PathSaiNfe)
         MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
 
         ' ler arquivo de log
@@ -148,7 +148,7 @@ Partial Public Class NFCe_Gerenciador
             Contador = Contador + 1
             If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
         Loop
-        Call LerLog_NFCe.log(ws_Nota, PathSaiNfe)
+        Call LerLogACBR.log(ws_Nota, PathSaiNfe)
 
         ' A failed validation is only reported here. The flow still goes on to send.
         If ws_ok = False Then
@@ -199,7 +199,7 @@ Partial Public Class NFCe_Gerenciador
 
         MeuLog.log(String.Format(Now & " - PDV - Enviando XML para autorização."), App_Path() & "LOGCaixa.dat")
 
-        Call LimparLog2.logEvento(PathSaiNfe)
+        Call LimparLog.log(PathSaiNfe)
         MeuLog.log("NFE.EnviarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml,1,1,0,1,1)", PathEntNfe)
 
         ' ler arquivo de log
@@ -210,7 +210,7 @@ Partial Public Class NFCe_Gerenciador
             If Contador > 100 Then Xmotivo = "Monitor ACBR Não esta Ativo" : Exit Do
         Loop
         ' Only six characters starting at the third are passed, so "0012345678" becomes "123456".
-        Call LerLog_NFCe.log(Mid(ws_Nota, 3, 6), PathSaiNfe)
+        Call LerLogACBR.log(Mid(ws_Nota, 3, 6), PathSaiNfe)
 
         Me.Cursor = Cursors.Default
 
