@@ -227,20 +227,20 @@ Partial Public Class Caixa
         Analitico = False
         VerificarPermissao()
         ' VerificarPermissao leaves ws_erro at "1" when the user may not see reports.
-        If ws_erro = "1" Then Exit Sub
+        If ws_erro = 1 Then Exit Sub
         If Fu_le_Meuini("Caixa", "Fechamento40Colunas", 3).Trim.ToUpper = "S" Then
             If MsgBox("Imprimir Analítico/Detalhes ?", vbQuestion + vbYesNo) = vbYes Then
                 Analitico = True
                 ' LOJAMODELO companies get separate detailed and summary layouts. Every other
                 ' company gets the analytic layout either way, told apart only by Analitico.
-                If Empresas.h.ToUpper.Contains("LOJAMODELO") Then
+                If Empresas.NomeEmpresa.ToUpper.Contains("LOJAMODELO") Then
                     Caixa_Fechamento_40_Colunas()
                 Else
                     Caixa_Fechamento_40_Colunas_Analitico()
                 End If
 
             Else
-                If Empresas.h.ToUpper.Contains("LOJAMODELO") Then
+                If Empresas.NomeEmpresa.ToUpper.Contains("LOJAMODELO") Then
                     Caixa_Resumo_40_Colunas()
                 Else
                     Caixa_Fechamento_40_Colunas_Analitico()

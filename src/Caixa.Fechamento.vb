@@ -21,13 +21,13 @@ Partial Public Class Caixa
         Caixax = oCaixa.ConsultarCaixaPorRecebimento(Mid(DataDoCaixa.Value, 7, 4) & "/" & Mid(DataDoCaixa.Value, 4, 2) & "/" & Mid(DataDoCaixa.Value, 1, 2))
         If Caixax Is Nothing Then
             MsgBox("Não existem movimento para a data informada.", vbCritical)
-            ws_erro = "1"
+            ws_erro = 1
             Exit Sub
         End If
         Try
             If Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim <> "" Then
                 ImpressoraPadrão = GetDefaultPrinter()
-                SetPrinterDefault(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
+                SetDefaultPrinter(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
             End If
 
             Dim Printer As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer

@@ -118,7 +118,7 @@ Partial Public Class Caixa
             ws_linha &= "CNPJ =" & Fu_le_Meuini("SAT", "CNPJ", 50).Trim & vbNewLine
             ws_linha &= "IE = " & Fu_le_Meuini("SAT", "InscricaoEstadual", 50).Trim & vbNewLine
             ws_linha &= "IM =" & Fu_le_Meuini("SAT", "InscricaoMunicipal", 20).Trim & vbNewLine
-            ws_linha &= "xNome =" & Empresa.h & vbNewLine
+            ws_linha &= "xNome =" & Empresa.NomeEmpresa & vbNewLine
             ws_linha &= "xFant =" & Empresa.Fantasia & vbNewLine
             ws_linha &= "indRatISSQN = N" & vbNewLine
             ws_linha &= "cRegTrib = " & Empresa.Regime & vbNewLine
@@ -135,7 +135,7 @@ Partial Public Class Caixa
             ws_linha &= "IE =111111111111" & vbNewLine
             ws_linha &= "IM =123123" & vbNewLine
             ws_linha &= "indRatISSQN = N" & vbNewLine
-            ws_linha &= "xNome =" & Empresa.h & vbNewLine
+            ws_linha &= "xNome =" & Empresa.NomeEmpresa & vbNewLine
             ws_linha &= "xFant =" & Empresa.Fantasia & vbNewLine
             ws_linha &= "xLgr =" & Empresa.Endereço.Trim & vbNewLine
             ws_linha &= "nro =" & Empresa.Numero.Trim & vbNewLine
@@ -338,7 +338,7 @@ Partial Public Class Caixa
                 If ws_Regras Then
                     ws_linha = ws_linha & "Orig =" & Mid(ws_cst, 1, 1) & vbNewLine
                     ws_linha = ws_linha & "CST =" & Mid(ws_cst, 2, 2) & vbNewLine
-                    If Empresa.h.Contains("LOJAEXEMPLO") Then
+                    If Empresa.NomeEmpresa.Contains("LOJAEXEMPLO") Then
                         Select Case Regras(0).sitTributariaNfe
                             Case "200"
                                 ws_percIcms = 18
@@ -362,7 +362,7 @@ Partial Public Class Caixa
                     ' its discount share. Otherwise the base is the gross item total.
                     ' ws_DescontoRateado stays 0 unless a sale-wide discount exists, because it is
                     ' reset before the loop and changed only in that branch.
-                    If Empresa.h.Contains("LOJAEXEMPLO") Then
+                    If Empresa.NomeEmpresa.Contains("LOJAEXEMPLO") Then
                         ws_linha = ws_linha & "pICMS =" & ws_percIcms & vbNewLine
                         ws_linha = ws_linha & "vBC =" & (ws_TotItem - ws_DescontoRateado) & vbNewLine
                         ws_linha = ws_linha & "vICMS =" & (((ws_TotItem - ws_DescontoRateado) * ws_percIcms) / 100) & vbNewLine
@@ -391,7 +391,7 @@ Partial Public Class Caixa
             'Pis ini
             ' An item without a rule takes the product's own PIS/COFINS codes, as with no PIS setting.
             If ws_Regras And (Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "") Then
-                If Empresa.h.Contains("LOJAEXEMPLO") Then
+                If Empresa.NomeEmpresa.Contains("LOJAEXEMPLO") Then
                     ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbNewLine
                     ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbNewLine
                     ws_linha = ws_linha & "vBC =" & (ws_TotItem - ws_DescontoRateado) & vbNewLine
@@ -590,7 +590,7 @@ Partial Public Class Caixa
         End While
 
         LerLogACBR.log(ws_nota, PathSaiNfe)
-        If Not CBool(ws_ok) Then
+        If Not ws_ok Then
             MsgBox(Xmotivo, MsgBoxStyle.Critical)
             LInhaLog &= Now & " SAT - Erro na emissão do pedido: " & Pedido & " erro: " & Xmotivo & vbNewLine
             Exit Function
@@ -630,7 +630,7 @@ Partial Public Class Caixa
                 Loop
 
                 LerLogACBR.log(ws_nota, PathSaiNfe)
-                If Not CBool(ws_ok) Then
+                If Not ws_ok Then
                     MsgBox(Xmotivo, MsgBoxStyle.OkOnly)
                     LInhaLog &= Now & " SAT - Erro ao imprimir SAT não localizado: " & Pedido & " erro: " & Xmotivo & vbNewLine
                 End If

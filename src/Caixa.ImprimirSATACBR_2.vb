@@ -76,81 +76,81 @@ Partial Public Class Caixa
 
         ' Monta aqui o corpo do CFe
 
-        ws_linha = "[infCFe]" & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "Versao = " & Fu_le_Meuini("SAT2", "Versao", 10).Trim & Chr(13) & Chr(10)
-        ws_linha = ws_linha & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "[Identificacao]" & Chr(13) & Chr(10)
+        ws_linha = "[infCFe]" & vbCrLf
+        ws_linha = ws_linha & "Versao = " & Fu_le_Meuini("SAT2", "Versao", 10).Trim & vbCrLf
+        ws_linha = ws_linha & vbCrLf
+        ws_linha = ws_linha & "[Identificacao]" & vbCrLf
         ' ModoSat "PRODUCAO" selects the identity here, tpAmb and [Emitente]. Every other value
         ' runs in test mode with fixed identification.
         If Fu_le_Meuini("SAT2", "ModoSat", 20).Trim.ToUpper = "PRODUCAO" Then
-            ws_linha = ws_linha & "CNPJ = " & "07293766000150" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "signAC =" & Fu_le_Meuini("SAT2", "signAC", 350).Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "CNPJ = " & "07293766000150" & vbCrLf
+            ws_linha = ws_linha & "signAC =" & Fu_le_Meuini("SAT2", "signAC", 350).Trim & vbCrLf
+            ws_linha = ws_linha & vbCrLf
         Else
             ' In test mode with VerificarACBR "S", CNPJ and signAC come from the ACBr Monitor's
             ' own settings instead of the fixed values.
             If Fu_le_Meuini("Caixa", "VerificarACBR", 3).ToUpper = "S" Then
-                ws_linha = ws_linha & "CNPJ = " & Fu_le_MeuiniACBR("SATSwH", "CNPJ", 20) & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "signAC = " & Fu_le_MeuiniACBR("SATSwH", "Assinatura", 350) & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "CNPJ = " & Fu_le_MeuiniACBR("SATSwH", "CNPJ", 20) & vbCrLf
+                ws_linha = ws_linha & "signAC = " & Fu_le_MeuiniACBR("SATSwH", "Assinatura", 350) & vbCrLf
             Else
-                ws_linha = ws_linha & "CNPJ = 16716114000172" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "signAC =SGR-SAT SISTEMA DE GESTAO E RETAGUARDA Do SAT" & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "CNPJ = 16716114000172" & vbCrLf
+                ws_linha = ws_linha & "signAC =SGR-SAT SISTEMA DE GESTAO E RETAGUARDA Do SAT" & vbCrLf & vbCrLf
             End If
-            ws_linha = ws_linha & Chr(13) & Chr(10)
+            ws_linha = ws_linha & vbCrLf
         End If
         ' IBGE municipality codes start with the two-digit state code, so the first two characters
         ' give cUF.
-        ws_linha = ws_linha & "cUF = " & Mid(Empresas.Ibge, 1, 2) & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "cUF = " & Mid(Empresas.Ibge, 1, 2) & vbCrLf
         ' The order number serves as both cNF and nCFe.
-        ws_linha = ws_linha & "cNF = " & ListaDePedidos(0).número & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "nserieSAT = " & Fu_le_Meuini("SAT2", "SerialSAT", 350).Trim & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "nCFe = " & ListaDePedidos(0).número & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "cNF = " & ListaDePedidos(0).número & vbCrLf
+        ws_linha = ws_linha & "nserieSAT = " & Fu_le_Meuini("SAT2", "SerialSAT", 350).Trim & vbCrLf
+        ws_linha = ws_linha & "nCFe = " & ListaDePedidos(0).número & vbCrLf
         ' Date and time come from this machine and follow its regional format settings.
-        ws_linha = ws_linha & "dEmi = " & FormatDateTime(Today, 2) & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "hEmi = " & TimeOfDay & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "dEmi = " & FormatDateTime(Today, DateFormat.ShortDate) & vbCrLf
+        ws_linha = ws_linha & "hEmi = " & TimeOfDay & vbCrLf
         If Fu_le_Meuini("SAT2", "ModoSat", 20).Trim.ToUpper = "PRODUCAO" Then
-            ws_linha = ws_linha & "tpAmb = 1" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "tpAmb = 1" & vbCrLf
         Else
-            ws_linha = ws_linha & "tpAmb = 2" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "tpAmb = 2" & vbCrLf
         End If
-        ws_linha = ws_linha & "numeroCaixa = 1" & Chr(13) & Chr(10)
-        ws_linha = ws_linha & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "numeroCaixa = 1" & vbCrLf
+        ws_linha = ws_linha & vbCrLf
 
-        ws_linha = ws_linha & "[Emitente]" & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "[Emitente]" & vbCrLf
         If Fu_le_Meuini("SAT2", "ModoSat", 20).Trim.ToUpper = "PRODUCAO" Then
-            ws_linha = ws_linha & "CNPJ =" & Fu_le_Meuini("SAT2", "CNPJ", 50).Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "IE = " & Fu_le_Meuini("SAT2", "InscricaoEstadual", 50).Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "IM =" & Fu_le_Meuini("SAT2", "InscricaoMunicipal", 20).Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xNome =" & Empresa.NomeEmpresa & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xFant =" & Empresa.Fantasia & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "indRatISSQN = N" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "cRegTrib = " & Empresa.Regime & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "cRegTribISSQN =" & Empresa.Regime & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xLgr =" & Empresa.Endereço.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "nro =" & Empresa.Numero.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xCpl =" & Empresa.EndCobrança.Trim & " " & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xBairro =" & Empresa.Bairro.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xMun =" & Empresa.Cidade.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "CEP =" & Empresa.Cep.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "UF =" & Empresa.Estado.Trim & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "CNPJ =" & Fu_le_Meuini("SAT2", "CNPJ", 50).Trim & vbCrLf
+            ws_linha = ws_linha & "IE = " & Fu_le_Meuini("SAT2", "InscricaoEstadual", 50).Trim & vbCrLf
+            ws_linha = ws_linha & "IM =" & Fu_le_Meuini("SAT2", "InscricaoMunicipal", 20).Trim & vbCrLf
+            ws_linha = ws_linha & "xNome =" & Empresa.NomeEmpresa & vbCrLf
+            ws_linha = ws_linha & "xFant =" & Empresa.Fantasia & vbCrLf
+            ws_linha = ws_linha & "indRatISSQN = N" & vbCrLf
+            ws_linha = ws_linha & "cRegTrib = " & Empresa.Regime & vbCrLf
+            ws_linha = ws_linha & "cRegTribISSQN =" & Empresa.Regime & vbCrLf
+            ws_linha = ws_linha & "xLgr =" & Empresa.Endereço.Trim & vbCrLf
+            ws_linha = ws_linha & "nro =" & Empresa.Numero.Trim & vbCrLf
+            ws_linha = ws_linha & "xCpl =" & Empresa.EndCobrança.Trim & " " & vbCrLf
+            ws_linha = ws_linha & "xBairro =" & Empresa.Bairro.Trim & vbCrLf
+            ws_linha = ws_linha & "xMun =" & Empresa.Cidade.Trim & vbCrLf
+            ws_linha = ws_linha & "CEP =" & Empresa.Cep.Trim & vbCrLf
+            ws_linha = ws_linha & "UF =" & Empresa.Estado.Trim & vbCrLf
         Else
-            ws_linha = ws_linha & "CNPJ =11111111111111" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "IE =111111111111" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "IM =123123" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "indRatISSQN = N" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xNome =" & Empresa.NomeEmpresa & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xFant =" & Empresa.Fantasia & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xLgr =" & Empresa.Endereço.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "nro =" & Empresa.Numero.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xCpl =" & Empresa.EndCobrança.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xBairro =" & Empresa.Bairro.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "xMun =" & Empresa.Cidade.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "CEP =" & Empresa.Cep.Trim & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "UF =" & Empresa.Estado.Trim & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "CNPJ =11111111111111" & vbCrLf
+            ws_linha = ws_linha & "IE =111111111111" & vbCrLf
+            ws_linha = ws_linha & "IM =123123" & vbCrLf
+            ws_linha = ws_linha & "indRatISSQN = N" & vbCrLf
+            ws_linha = ws_linha & "xNome =" & Empresa.NomeEmpresa & vbCrLf
+            ws_linha = ws_linha & "xFant =" & Empresa.Fantasia & vbCrLf
+            ws_linha = ws_linha & "xLgr =" & Empresa.Endereço.Trim & vbCrLf
+            ws_linha = ws_linha & "nro =" & Empresa.Numero.Trim & vbCrLf
+            ws_linha = ws_linha & "xCpl =" & Empresa.EndCobrança.Trim & vbCrLf
+            ws_linha = ws_linha & "xBairro =" & Empresa.Bairro.Trim & vbCrLf
+            ws_linha = ws_linha & "xMun =" & Empresa.Cidade.Trim & vbCrLf
+            ws_linha = ws_linha & "CEP =" & Empresa.Cep.Trim & vbCrLf
+            ws_linha = ws_linha & "UF =" & Empresa.Estado.Trim & vbCrLf
         End If
-        ws_linha = ws_linha & Chr(13) & Chr(10)
+        ws_linha = ws_linha & vbCrLf
 
-        ws_linha = ws_linha & "[Destinatario]" & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "[Destinatario]" & vbCrLf
         ' A customer code above zero with a loaded Cliente uses its CgcCpf with dots and bars
         ' removed, falling back to the cpf passed in when blank. In every other case the receipt
         ' goes to "Consumidor" with that cpf.
@@ -158,34 +158,34 @@ Partial Public Class Caixa
             If Cliente Is Nothing = True Then
                 ws_linha = ws_linha & "CNPJCPF =" & cCNPJCPF & vbCrLf
                 ws_linha = ws_linha & "xNome =" & "Consumidor" & vbCrLf
-                ws_linha = ws_linha & Chr(13) & Chr(10)
+                ws_linha = ws_linha & vbCrLf
             Else
                 If Cliente.CgcCpf.Trim = "" Then
                     ws_linha = ws_linha & "CNPJCPF =" & cCNPJCPF & vbCrLf
                 Else
-                    ws_linha = ws_linha & "CNPJCPF =" & EliminaPontoseBarras(Cliente.CgcCpf) & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "CNPJCPF =" & EliminaPontoseBarras(Cliente.CgcCpf) & vbCrLf
                 End If
 
                 ' The name is cut to 60 characters. [Entrega] is written only when Endereço is
                 ' loaded; a blank number is sent as "0", and a blank district as " -- ", with the
                 ' district cut to 20 characters.
-                ws_linha = ws_linha & "xNome =" & Mid(Cliente.RazaoSocial, 1, 60) & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "xNome =" & Mid(Cliente.RazaoSocial, 1, 60) & vbCrLf
                 If Endereço Is Nothing = False Then
-                    ws_linha = ws_linha & "[Entrega]" & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "[Entrega]" & vbCrLf
 
-                    ws_linha = ws_linha & "xLgr = " & Endereço.Rua.Trim & " " & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "nro = " & IIf(Endereço.Numero.Trim = "", "0", Endereço.Numero) & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "xCpl =" & Endereço.Complemento.Trim & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "xBairro = " & IIf(Endereço.Bairro.Trim = "", " -- ", Mid(Endereço.Bairro.Trim, 1, 20)) & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "xMun = " & Endereço.Cidade.Trim & " " & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "UF = " & Endereço.Estado & " " & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "xLgr = " & Endereço.Rua.Trim & " " & vbCrLf
+                    ws_linha = ws_linha & "nro = " & IIf(Endereço.Numero.Trim = "", "0", Endereço.Numero) & vbCrLf
+                    ws_linha = ws_linha & "xCpl =" & Endereço.Complemento.Trim & vbCrLf
+                    ws_linha = ws_linha & "xBairro = " & IIf(Endereço.Bairro.Trim = "", " -- ", Mid(Endereço.Bairro.Trim, 1, 20)) & vbCrLf
+                    ws_linha = ws_linha & "xMun = " & Endereço.Cidade.Trim & " " & vbCrLf
+                    ws_linha = ws_linha & "UF = " & Endereço.Estado & " " & vbCrLf
+                    ws_linha = ws_linha & vbCrLf
                 End If
             End If
         Else
             ws_linha = ws_linha & "CNPJCPF =" & cCNPJCPF & vbCrLf
             ws_linha = ws_linha & "xNome =" & "Consumidor" & vbCrLf
-            ws_linha = ws_linha & Chr(13) & Chr(10)
+            ws_linha = ws_linha & vbCrLf
         End If
 
         ws_totalimposto = 0
@@ -213,48 +213,48 @@ Partial Public Class Caixa
             ' ws_Item numbers only emitted products, so sections stay consecutive when lines are
             ' skipped. The ObsFiscoDet, ICMS, PIS and COFINS sections reuse the same number to tie
             ' them to the product.
-            ws_linha = ws_linha & "[Produto" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "cProd =" & ListaDePedidos(i).produto & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "infAdProd =" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "[Produto" & Format(ws_Item, "000") & "]" & vbCrLf
+            ws_linha = ws_linha & "cProd =" & ListaDePedidos(i).produto & vbCrLf
+            ws_linha = ws_linha & "infAdProd =" & vbCrLf
             ' cEAN is filled only for a 13-character barcode that passes Ean13; otherwise it is
             ' sent empty.
             If Produto.estoque_CodBarras.Trim <> "" Then
                 If Produto.estoque_CodBarras.Trim.Length = 13 Then
                     If Ean13(Produto.estoque_CodBarras.Trim) = True Then
-                        ws_linha = ws_linha & "cEAN =" & Produto.estoque_CodBarras & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cEAN =" & Produto.estoque_CodBarras & vbCrLf
                     Else
-                        ws_linha = ws_linha & "cEAN =" & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cEAN =" & vbCrLf
                     End If
                 Else
-                    ws_linha = ws_linha & "cEAN =" & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cEAN =" & vbCrLf
                 End If
             Else
-                ws_linha = ws_linha & "cEAN =" & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "cEAN =" & vbCrLf
             End If
-            ws_linha = ws_linha & "NCM =" & Produto.NCM & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "NCM =" & Produto.NCM & vbCrLf
             If ListaDePedidos(i).Descrição.Trim = "" Then
-                ws_linha = ws_linha & "xProd =" & Produto.estoque_descrição & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "xProd =" & Produto.estoque_descrição & vbCrLf
             Else
-                ws_linha = ws_linha & "xProd =" & ListaDePedidos(i).Descrição & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "xProd =" & ListaDePedidos(i).Descrição & vbCrLf
             End If
             ' A missing rule does not stop the receipt. It is logged, the item falls back to CFOP
             ' 5102 and code "000", and ws_Regras False steers the ICMS section below.
             Regras = oRegras.ConsultarRegrasPorNatureza("SAT", "F", Produto.SitTributária.Trim)
             If Regras Is Nothing Then
                 MsgBox("Regra : " & Produto.SitTributária & " não encontrada para o produto: " & " " & Produto.estoque_codigo, MsgBoxStyle.Critical)
-                LInhaLog = LInhaLog & Now & " - Regra não encontrada, produto: " & Produto.estoque_codigo & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "Cfop = 5102" & Chr(13) & Chr(10)
+                LInhaLog = LInhaLog & Now & " - Regra não encontrada, produto: " & Produto.estoque_codigo & vbCrLf
+                ws_linha = ws_linha & "Cfop = 5102" & vbCrLf
                 ws_Regras = False
                 ws_cfop = "5102"
                 ws_cst = "000"
             Else
-                ws_linha = ws_linha & "Cfop = " & Regras(0).cfop & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "Cfop = " & Regras(0).cfop & vbCrLf
                 ws_Regras = True
                 ws_cfop = Regras(0).cfop
                 ws_cst = Regras(0).sitTributariaNfe
             End If
-            ws_linha = ws_linha & "uCom =" & Mid(Produto.estoque_unidade, 1, 6) & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "qCom =" & ListaDePedidos(i).qte & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "uCom =" & Mid(Produto.estoque_unidade, 1, 6) & vbCrLf
+            ws_linha = ws_linha & "qCom =" & ListaDePedidos(i).qte & vbCrLf
             ' FormatNumber rounds to cents and returns text. Removing "." strips the thousands
             ' separator in a locale where "." groups digits and "," is the decimal mark, so
             ' "1.234,50" becomes "1234,50" before it is used as a number.
@@ -279,18 +279,18 @@ Partial Public Class Caixa
                         ws_SomatorioDescontos += 0.01
                     End If
                 End If
-                ws_linha = ws_linha & "vUnCom =" & ListaDePedidos(i).valor & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "vDesc =" & ws_DescontoRateado & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "vUnCom =" & ListaDePedidos(i).valor & vbCrLf
+                ws_linha = ws_linha & "vDesc =" & ws_DescontoRateado & vbCrLf
             Else
-                ws_linha = ws_linha & "vUnCom =" & ListaDePedidos(i).valor & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "vUnCom =" & ListaDePedidos(i).valor & vbCrLf
                 ' Without a sale-wide discount, the line's own desconto is sent as vDesc, and only
                 ' when positive.
                 If ListaDePedidos(i).desconto > 0 Then
-                    ws_linha = ws_linha & "vDesc =" & ListaDePedidos(i).desconto & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "vDesc =" & ListaDePedidos(i).desconto & vbCrLf
                 End If
             End If
-            ws_linha = ws_linha & "indRegra = A" & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "vOutro = 0" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "indRegra = A" & vbCrLf
+            ws_linha = ws_linha & "vOutro = 0" & vbCrLf
 
             ' All branches give the same figure: tributo percent of the item total, so 12.5 on
             ' 80.00 gives 10.00. The rounded value is summed into ws_totalimposto for
@@ -305,27 +305,27 @@ Partial Public Class Caixa
             End Select
 
             ws_totalimposto = ws_totalimposto + ws_imposto
-            ws_linha = ws_linha & "vItem12741 =" & FormatNumber(ws_imposto, 2) & Chr(13) & Chr(10)
-            ws_linha = ws_linha & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "vItem12741 =" & FormatNumber(ws_imposto, 2) & vbCrLf
+            ws_linha = ws_linha & vbCrLf
             ' The ObsFiscoDet section is always written, but its CEST lines appear only when the
             ' product has one.
-            ws_linha = ws_linha & "[ObsFiscoDet" & Format(ws_Item, "000") & "001]" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "[ObsFiscoDet" & Format(ws_Item, "000") & "001]" & vbCrLf
             If Produto.cest.Trim <> "" Then
-                ws_linha = ws_linha & "xCampoDet = Cod. CEST" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "xTextoDet = " & Produto.cest & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "xCampoDet = Cod. CEST" & vbCrLf
+                ws_linha = ws_linha & "xTextoDet = " & Produto.cest & vbCrLf
             End If
-            ws_linha = ws_linha & Chr(13) & Chr(10)
-            ws_linha = ws_linha & "[ICMS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
+            ws_linha = ws_linha & vbCrLf
+            ws_linha = ws_linha & "[ICMS" & Format(ws_Item, "000") & "]" & vbCrLf
             ' Regime "1" sends a CSOSN from digits 2 to 4 with no rate or amounts; "0102" gives
             ' Orig 0 and CSOSN 102. Otherwise digits 2 and 3 are the CST, so "060" gives Orig 0
             ' and CST 60.
             If Empresas.Regime = "1" Then
-                ws_linha = ws_linha & "Orig =" & Mid(ws_cst, 1, 1) & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "CSOSN =" & Mid(ws_cst, 2, 3) & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "Orig =" & Mid(ws_cst, 1, 1) & vbCrLf
+                ws_linha = ws_linha & "CSOSN =" & Mid(ws_cst, 2, 3) & vbCrLf
             Else
                 If ws_Regras Then
-                    ws_linha = ws_linha & "Orig =" & Mid(ws_cst, 1, 1) & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "CST =" & Mid(ws_cst, 2, 2) & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "Orig =" & Mid(ws_cst, 1, 1) & vbCrLf
+                    ws_linha = ws_linha & "CST =" & Mid(ws_cst, 2, 2) & vbCrLf
                     ' For a company whose name contains "FORMOSA", the rate is picked by the full
                     ' code, and only "041" goes to zero.
                     If Empresa.NomeEmpresa.Contains("FORMOSA") Then
@@ -353,112 +353,112 @@ Partial Public Class Caixa
                     ' full total. For 100.00 with 10.00 off, FORMOSA gets vBC 90 and vICMS 16.2,
                     ' and others get vBC 100 and vICMS 18. These values are not rounded to cents.
                     If Empresa.NomeEmpresa.Contains("FORMOSA") Then
-                        ws_linha = ws_linha & "pICMS =" & ws_percIcms & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vICMS =" & ((ws_TotItem - ws_DescontoRateado) * ws_percIcms) / 100 & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "pICMS =" & ws_percIcms & vbCrLf
+                        ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & vbCrLf
+                        ws_linha = ws_linha & "vICMS =" & ((ws_TotItem - ws_DescontoRateado) * ws_percIcms) / 100 & vbCrLf
                     ElseIf ws_percIcms > 0 Then
-                        ws_linha = ws_linha & "pICMS =" & ws_percIcms & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vBC =" & ws_TotItem & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vICMS =" & (ws_TotItem * ws_percIcms) / 100 & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "pICMS =" & ws_percIcms & vbCrLf
+                        ws_linha = ws_linha & "vBC =" & ws_TotItem & vbCrLf
+                        ws_linha = ws_linha & "vICMS =" & (ws_TotItem * ws_percIcms) / 100 & vbCrLf
                     Else
-                        ws_linha = ws_linha & "pICMS =0" & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vICMS =0" & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "pICMS =0" & vbCrLf
+                        ws_linha = ws_linha & "vBC =0" & vbCrLf
+                        ws_linha = ws_linha & "vICMS =0" & vbCrLf
                     End If
                 Else ' Regra não encontrada
                     ' With no rule found, the item is sent as CST 00 at 18% on the item total less
                     ' its discount share, matching the CFOP 5102 fallback above.
-                    ws_linha = ws_linha & "Orig =0" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "CST =00" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "pICMS =18.00" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vICMS =" & ((ws_TotItem - ws_DescontoRateado) * 18) / 100 & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "Orig =0" & vbCrLf
+                    ws_linha = ws_linha & "CST =00" & vbCrLf
+                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & vbCrLf
+                    ws_linha = ws_linha & "pICMS =18.00" & vbCrLf
+                    ws_linha = ws_linha & "vICMS =" & ((ws_TotItem - ws_DescontoRateado) * 18) / 100 & vbCrLf
                 End If
             End If
-            ws_linha = ws_linha & Chr(13) & Chr(10)
+            ws_linha = ws_linha & vbCrLf
 
             '<<<----PIS/Cofins---->>>
             ' An item without a rule takes the product's own PIS/COFINS codes, as with no PIS setting.
             If ws_Regras And (Fu_le_Meuini("Produto", "PIS", 10).Trim <> "" Or Fu_le_Meuini("Produtos", "PIS", 10).Trim <> "") Then
                 If Empresa.NomeEmpresa.Contains("FORMOSA") Then
-                    ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbCrLf
+                    ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbCrLf
+                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & vbCrLf
                     ' The setting is a percentage written as a fraction, so 1.65 becomes pPIS
                     ' 0.0165. vPIS is the base times 1.65/100, rounded to cents.
-                    ws_linha = ws_linha & "pPIS =" & Fu_le_Meuini("Produto", "PIS", 10) / 100 & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vPIS =" & FormatNumber((ws_TotItem - ws_DescontoRateado) * Fu_le_Meuini("Produto", "PIS", 10) / 100, 2) & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "pCOFINS =" & Fu_le_Meuini("Produto", "COFINS", 10) / 100 & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vCOFINS =" & FormatNumber((ws_TotItem - ws_DescontoRateado) * Fu_le_Meuini("Produto", "COFINS", 10) / 100, 2) & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "pPIS =" & Fu_le_Meuini("Produto", "PIS", 10) / 100 & vbCrLf
+                    ws_linha = ws_linha & "vPIS =" & FormatNumber((ws_TotItem - ws_DescontoRateado) * Fu_le_Meuini("Produto", "PIS", 10) / 100, 2) & vbCrLf
+                    ws_linha = ws_linha & vbCrLf
+                    ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & vbCrLf
+                    ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & vbCrLf
+                    ws_linha = ws_linha & "vBC =" & ws_TotItem - ws_DescontoRateado & vbCrLf
+                    ws_linha = ws_linha & "pCOFINS =" & Fu_le_Meuini("Produto", "COFINS", 10) / 100 & vbCrLf
+                    ws_linha = ws_linha & "vCOFINS =" & FormatNumber((ws_TotItem - ws_DescontoRateado) * Fu_le_Meuini("Produto", "COFINS", 10) / 100, 2) & vbCrLf
+                    ws_linha = ws_linha & vbCrLf
                 Else ' Outras Empresas
                     ' For other companies only PIS code "01" is taxed, on the full item total.
                     ' "06" and any other code send zero base, rate and value.
                     Select Case Regras(0).tipoPis
                         Case "06"
-                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pPIS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vPIS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pCOFINS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vCOFINS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
+                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbCrLf
+                            ws_linha = ws_linha & "vBC =0" & vbCrLf
+                            ws_linha = ws_linha & "pPIS =0" & vbCrLf
+                            ws_linha = ws_linha & "vPIS =0" & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
+                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & vbCrLf
+                            ws_linha = ws_linha & "vBC =0" & vbCrLf
+                            ws_linha = ws_linha & "pCOFINS =0" & vbCrLf
+                            ws_linha = ws_linha & "vCOFINS =0" & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
                         Case "01"
-                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =" & ws_TotItem & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pPIS =" & Fu_le_Meuini("Produtos", "PIS", 10) / 100 & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vPIS =" & FormatNumber(ws_TotItem * Fu_le_Meuini("Produtos", "PIS", 10) / 100, 2) & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =" & ws_TotItem & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pCOFINS =" & Fu_le_Meuini("Produtos", "COFINS", 10) / 100 & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vCOFINS =" & FormatNumber(ws_TotItem * Fu_le_Meuini("Produtos", "COFINS", 10) / 100, 2) & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
+                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbCrLf
+                            ws_linha = ws_linha & "vBC =" & ws_TotItem & vbCrLf
+                            ws_linha = ws_linha & "pPIS =" & Fu_le_Meuini("Produtos", "PIS", 10) / 100 & vbCrLf
+                            ws_linha = ws_linha & "vPIS =" & FormatNumber(ws_TotItem * Fu_le_Meuini("Produtos", "PIS", 10) / 100, 2) & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
+                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & vbCrLf
+                            ws_linha = ws_linha & "vBC =" & ws_TotItem & vbCrLf
+                            ws_linha = ws_linha & "pCOFINS =" & Fu_le_Meuini("Produtos", "COFINS", 10) / 100 & vbCrLf
+                            ws_linha = ws_linha & "vCOFINS =" & FormatNumber(ws_TotItem * Fu_le_Meuini("Produtos", "COFINS", 10) / 100, 2) & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
                         Case Else
-                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pPIS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vPIS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "pCOFINS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & "vCOFINS =0" & Chr(13) & Chr(10)
-                            ws_linha = ws_linha & Chr(13) & Chr(10)
+                            ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoPis & vbCrLf
+                            ws_linha = ws_linha & "vBC =0" & vbCrLf
+                            ws_linha = ws_linha & "pPIS =0" & vbCrLf
+                            ws_linha = ws_linha & "vPIS =0" & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
+                            ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & vbCrLf
+                            ws_linha = ws_linha & "CST =" & Regras(0).tipoCofins & vbCrLf
+                            ws_linha = ws_linha & "vBC =0" & vbCrLf
+                            ws_linha = ws_linha & "pCOFINS =0" & vbCrLf
+                            ws_linha = ws_linha & "vCOFINS =0" & vbCrLf
+                            ws_linha = ws_linha & vbCrLf
 
                     End Select
                 End If
             Else
-                ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "CST =" & Produto.CSTPis & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "pPIS =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "vPIS =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "CST =" & Produto.CSTCofins & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "vBC =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "pCOFINS =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & "vCOFINS =0" & Chr(13) & Chr(10)
-                ws_linha = ws_linha & Chr(13) & Chr(10)
+                ws_linha = ws_linha & "[PIS" & Format(ws_Item, "000") & "]" & vbCrLf
+                ws_linha = ws_linha & "CST =" & Produto.CSTPis & vbCrLf
+                ws_linha = ws_linha & "vBC =0" & vbCrLf
+                ws_linha = ws_linha & "pPIS =0" & vbCrLf
+                ws_linha = ws_linha & "vPIS =0" & vbCrLf
+                ws_linha = ws_linha & vbCrLf
+                ws_linha = ws_linha & "[COFINS" & Format(ws_Item, "000") & "]" & vbCrLf
+                ws_linha = ws_linha & "CST =" & Produto.CSTCofins & vbCrLf
+                ws_linha = ws_linha & "vBC =0" & vbCrLf
+                ws_linha = ws_linha & "pCOFINS =0" & vbCrLf
+                ws_linha = ws_linha & "vCOFINS =0" & vbCrLf
+                ws_linha = ws_linha & vbCrLf
             End If
         Next
         ws_linha = ws_linha & "[Total]" & vbCrLf
-        ws_linha = ws_linha & "vCFeLei12741 =" & FormatNumber(ws_totalimposto, 2) & Chr(13) & Chr(10)
-        ws_linha = ws_linha & Chr(13) & Chr(10)
+        ws_linha = ws_linha & "vCFeLei12741 =" & FormatNumber(ws_totalimposto, 2) & vbCrLf
+        ws_linha = ws_linha & vbCrLf
 
         If Caixax Is Nothing = True Then
             Dim cont = 0
@@ -468,21 +468,21 @@ Partial Public Class Caixa
             For Each pagto As DataGridViewRow In frmFormasPagtoDireto.dgvFormasPagto_Direto.Rows
                 If pagto.Cells(1).Value <> "0,00" AndAlso pagto.Cells(1).Value <> "0" Then
                     cont += 1
-                    ws_linha = ws_linha & "[Pagto" & Format(cont, "000") & "]" & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "[Pagto" & Format(cont, "000") & "]" & vbCrLf
                     If pagto.Cells(0).Value = "DINHEIRO" Then
-                        ws_linha = ws_linha & "cMP = 01" & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cMP = 01" & vbCrLf
                         ' As with item totals, the dot is removed so that amounts of a thousand or
                         ' more reach the file without a group separator.
-                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & vbCrLf
                     ElseIf pagto.Cells(0).Value = "CARTÃO CRÉDITO" Then
-                        ws_linha = ws_linha & "cMP = 03" & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cMP = 03" & vbCrLf
+                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & vbCrLf
                     ElseIf pagto.Cells(0).Value = "CARTÃO DÉBITO" Then
-                        ws_linha = ws_linha & "cMP = 04" & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cMP = 04" & vbCrLf
+                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & vbCrLf
                     ElseIf pagto.Cells(0).Value = "CHEQUE" Then
-                        ws_linha = ws_linha & "cMP = 02" & Chr(13) & Chr(10)
-                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & Chr(13) & Chr(10)
+                        ws_linha = ws_linha & "cMP = 02" & vbCrLf
+                        ws_linha = ws_linha & "vMP =" & FormatNumber(pagto.Cells(1).Value, 2).Replace(".", "") & vbCrLf
                     End If
                 End If
             Next
@@ -493,60 +493,60 @@ Partial Public Class Caixa
             For i = 0 To Caixax.Count - 1
                 ws_linha = ws_linha & "[Pagto" & Format(i + 1, "000") & "]" & vbCrLf
                 If Caixax(i).Recebimento.ToUpper.Contains("DINHEIRO") Then
-                    ws_linha = ws_linha & "cMP = 01" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 01" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("CHEQUE") Then
-                    ws_linha = ws_linha & "cMP = 02" & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 02" & vbCrLf
                     ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("CRÉDITO") Or Caixax(i).Recebimento.ToUpper.Contains("CREDITO") Then
-                    ws_linha = ws_linha & "cMP = 03" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 03" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("DEBITO") Or Caixax(i).Recebimento.ToUpper.Contains("DÉBITO") Then
-                    ws_linha = ws_linha & "cMP = 04" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 04" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("CARTÃO") Or Caixax(i).Recebimento.ToUpper.Contains("CARTAO") Then
-                    ws_linha = ws_linha & "cMP = 03" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 03" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("BOLETO BANCÁRIO") Then
-                    ws_linha = ws_linha & "cMP = 15" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 15" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("DEPÓSITO BANCÁRIO") Then
-                    ws_linha = ws_linha & "cMP = 16" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 16" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("PIX") Then
-                    ws_linha = ws_linha & "cMP = 99" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 99" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("TRANSFERÊNCIA BANCÁRIA") Then
-                    ws_linha = ws_linha & "cMP = 18" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 18" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("PROGRAMA DE FIDELIDADE(CASHBACK)") Then
-                    ws_linha = ws_linha & "cMP = 19" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 19" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("SEM PAGAMENTO") Then
-                    ws_linha = ws_linha & "cMP = 90" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 90" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 ElseIf Caixax(i).Recebimento.ToUpper.Contains("OUTROS") Then
-                    ws_linha = ws_linha & "cMP = 99" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 99" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 Else
-                    ws_linha = ws_linha & "cMP = 99" & Chr(13) & Chr(10)
-                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & Chr(13) & Chr(10)
+                    ws_linha = ws_linha & "cMP = 99" & vbCrLf
+                    ws_linha = ws_linha & "vMP =" & FormatNumber(Caixax(i).valor, 2).Replace(".", "") & vbCrLf
                 End If
             Next
         End If
-        ws_linha = ws_linha & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "[DadosAdicionais]" & Chr(13) & Chr(10)
+        ws_linha = ws_linha & vbCrLf
+        ws_linha = ws_linha & "[DadosAdicionais]" & vbCrLf
 
         ' With ImprimirNumeroDoPedido "S", infCpl starts with the order number ahead of the notes.
         If Fu_le_Meuini("SAT2", "ImprimirNumeroDoPedido", 3).Trim.ToUpper = "S" Then
-            ws_linha = ws_linha & "infCpl =Pedido: " & ListaDePedidos(0).número & " " & ListaDePedidos(0).obs & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "infCpl =Pedido: " & ListaDePedidos(0).número & " " & ListaDePedidos(0).obs & vbCrLf
         Else
-            ws_linha = ws_linha & "infCpl =" & ListaDePedidos(0).obs & Chr(13) & Chr(10)
+            ws_linha = ws_linha & "infCpl =" & ListaDePedidos(0).obs & vbCrLf
         End If
-        ws_linha = ws_linha & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "[ObsFisco001]" & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "xCampo = " & Fu_le_Meuini("SAT2", "MensagemFixa", 50).Trim & Chr(13) & Chr(10)
-        ws_linha = ws_linha & "xTexto = " & Chr(13) & Chr(10)
+        ws_linha = ws_linha & vbCrLf
+        ws_linha = ws_linha & "[ObsFisco001]" & vbCrLf
+        ws_linha = ws_linha & "xCampo = " & Fu_le_Meuini("SAT2", "MensagemFixa", 50).Trim & vbCrLf
+        ws_linha = ws_linha & "xTexto = " & vbCrLf
         ' A write failure shows a message and stops before the bridge call, so no earlier sat.ini
         ' is sent.
         Try
@@ -600,7 +600,7 @@ Partial Public Class Caixa
                 ImprimeSAT = True
             End If
         End If
-        LInhaLog = LInhaLog & Now & " - inserindo registro no sat.mdb " & NomeArquivoSat & Chr(13) & Chr(10)
+        LInhaLog = LInhaLog & Now & " - inserindo registro no sat.mdb " & NomeArquivoSat & vbCrLf
         ' The sale is recorded before printing, so a declined or failed print never leaves an
         ' authorised receipt unrecorded.
         InserirRegistroSAT(ListaDePedidos(0).valor, Pedido)
@@ -623,7 +623,7 @@ Partial Public Class Caixa
                     LInhaLog = LInhaLog & Now & " SAT - Erro ao imprimir SAT não localizado: " & Pedido & " erro: " & Xmotivo & vbCrLf
                 End If
             Else
-                LInhaLog = LInhaLog & Now & " - Erro ao imprimir, arquivo SAT não localizado:" & NomeArquivoSat & Chr(13) & Chr(10)
+                LInhaLog = LInhaLog & Now & " - Erro ao imprimir, arquivo SAT não localizado:" & NomeArquivoSat & vbCrLf
                 MsgBox("Erro ao imprimir extrato, Arquivo SAT não localizado: " & NomeArquivoSat, MsgBoxStyle.Critical)
             End If
         End If

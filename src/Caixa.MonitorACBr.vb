@@ -27,7 +27,7 @@ Partial Public Class Caixa
 
     Public Sub ProcessarNota(ws_Nota As String)
         Dim xFatura As New BLL.Fatura
-        Dim RegFatura As New Model.Fatura
+        Dim RegFatura As Model.Fatura
 
         RegFatura = xFatura.ConsultarFaturaPorNúmero(ws_Nota, Modelo)
         If RegFatura Is Nothing Then
@@ -71,7 +71,7 @@ Partial Public Class Caixa
             Dim retEnvio As New RetEnvioNota
 
             Dim env As TipoAmbiente
-            Dim xml As New AtualizaXMLAutorizado
+            Dim atualizaXml As New AtualizaXMLAutorizado
 
             'Homologacao
             If Fu_le_Meuini("NotaFiscal", "Homologacao", 3).Trim = "S" Then
@@ -90,8 +90,8 @@ Partial Public Class Caixa
             If ret.Status = "100" Then
                 ' The XML is updated with the authorisation return before it is saved, so the
                 ' saved file carries the protocol; keep the update ahead of the save.
-                notaFiscal.ConteudoXml = xml.atualizaXMLAutorizado(notaFiscal, "3.10", ret)
-                xml.salvarNotaAutorizada(notaFiscal)
+                notaFiscal.ConteudoXml = atualizaXml.atualizaXMLAutorizado(notaFiscal, "3.10", ret)
+                atualizaXml.salvarNotaAutorizada(notaFiscal)
                 MsgBox(ret.Motivo, MsgBoxStyle.Information)
                 RegFatura.Chave = acessachave
                 RegFatura.Motivo = ret.Motivo
@@ -397,19 +397,17 @@ Partial Public Class Caixa
     End Function
 
     Function Fu_le_MeuiniACBR(ByVal VL_Sec As String, ByVal VL_Key As String, ByVal VL_Size As Integer) As String
-        On Error GoTo Err_Fu_le_Meuini
+        On Error GoTo Err_Fu_le_MeuiniACBR
         Dim VL_Default As String
         Dim VL_triStr As String
         Dim VL_Len As Integer
-        Dim mArquivoIniCaixa As String
         VL_Default = ""
         ' The buffer holds VL_Size characters, one of them the terminating null. With 200, values
         ' up to 199 characters come back.
         VL_triStr = Space(VL_Size)
         VL_Len = Len(VL_triStr)
-        mArquivoIniCaixa = ArquivoIniACBR
 
-        GetPrivateProfileString(VL_Sec, VL_Key, VL_Default, VL_triStr, VL_Len, mArquivoIniCaixa)
+        GetPrivateProfileString(VL_Sec, VL_Key, VL_Default, VL_triStr, VL_Len, ArquivoIniACBR)
         ' The unused part of the buffer holds spaces and nulls, and both are stripped.
         VL_triStr = VL_triStr.Trim.Replace(vbNullChar, "")
         Fu_le_MeuiniACBR = VL_triStr
@@ -417,16 +415,14 @@ Partial Public Class Caixa
 
 ' On any error the result becomes empty and execution continues with the statement after the one
 ' that failed.
-Err_Fu_le_Meuini:
+Err_Fu_le_MeuiniACBR:
         Fu_le_MeuiniACBR = VL_Default
         Resume Next
 
     End Function
 
-    Private Sub CopiaXMLAutorizados(ws_chave As String)
-        Dim sArquivo As String = App_Path() + "\nfe\"
-        Dim DestFileName As String = ws_chave + "-nfe.xml"
-        Dim arquivo As String = ws_chave + "-nfe.xml"
+    Private Sub CopiaXMLAutorizados(chave As String)
+        Dim arquivo As String = chave + "-nfe.xml"
         ' When the file is missing, nothing is copied and no message is shown.
         If System.IO.File.Exists(App_Path() & "\NFe" & "\" & arquivo) Then
             FileCopy(App_Path() + "\Nfe\" + arquivo, App_Path() & "\nfe\NFCe\xml\autorizadas\" & arquivo)

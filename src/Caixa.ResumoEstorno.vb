@@ -34,7 +34,7 @@ Partial Public Class Caixa
         ' ws_erro "1" tells the caller nothing was printed for this date.
         If Caixax Is Nothing Then
             MsgBox("Não existem movimento para a data informada.", vbCritical)
-            ws_erro = "1"
+            ws_erro = 1
             Exit Sub
         End If
         Try
@@ -42,7 +42,7 @@ Partial Public Class Caixa
             ' back to ImpressoraPadrão when printing ends or fails, only when the same key is non-empty.
             If Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim <> "" Then
                 ImpressoraPadrão = GetDefaultPrinter()
-                SetPrinterDefault(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
+                SetDefaultPrinter(Fu_le_Meuini("pedido", "impressorapadrao", 200).Trim)
             End If
 
             Dim Printer As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
@@ -157,7 +157,7 @@ Partial Public Class Caixa
         ' Only the query right gates this screen. ws_erro "1" tells the caller to stop.
         If PermissãoParaConsultar = False Then
             MsgBox("Usuário Sem Permissão.", MsgBoxStyle.Critical)
-            ws_erro = "1"
+            ws_erro = 1
             Exit Sub
         End If
     End Sub
@@ -228,7 +228,7 @@ Partial Public Class Caixa
         Dim w As Integer = 1
         If mVariaveisConfig.BaixaEstoqueCaixa = "S" Then
             ' estorno estoque
-            ListaDePedidos = OPedidos.ConsultarPedidoItens(NúmeroDoPedido)
+            ListaDePedidos = OPedidos.ConsultarPedido(NúmeroDoPedido)
             ' With no items found, nothing is changed. The log line is only added to LInhaLog and
             ' not written here.
             If ListaDePedidos Is Nothing Then

@@ -16,7 +16,7 @@ Public Class Email
         Dim SmtpMail As SmtpClient
         ws_erro = 0
         Dim Smtps As String = "smtplw.com.br"
-        Dim userAlririo As String = "sistema@loja.example"
+        Dim Remetente As String = "sistema@loja.example"
 
         If Assunto = "" Then
             MsgBox("Informe o assunto do email ...!!!", vbInformation, "Envia Email")
@@ -29,7 +29,7 @@ Public Class Email
         Mailmsg.To.Add(New MailAddress(Destino))
         Mailmsg.Bcc.Add(New MailAddress("sistema@loja.example"))
 
-        Mailmsg.From = New MailAddress(userAlririo)
+        Mailmsg.From = New MailAddress(Remetente)
         'Criar um email no formato html - otional
         Mailmsg.IsBodyHtml = True
         'Assunto da mensagem
@@ -48,7 +48,7 @@ Public Class Email
             SmtpMail = New SmtpClient(Smtps)
             SmtpMail.Credentials = New System.Net.NetworkCredential("SMTP_USER", "SMTP_PASSWORD")
             SmtpMail.EnableSsl = True
-            SmtpMail.Port = "587"
+            SmtpMail.Port = 587
             ' Timeout is in milliseconds: 600000 = 10 minutes.
             SmtpMail.Timeout = 600000
             SmtpMail.Send(Mailmsg)

@@ -9,7 +9,7 @@ Public Class FrmCPF
 
     ' Only digits and Backspace are typed in.
     Private Sub TxtCPF_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TxtCPF.KeyPress
-        If Not (Char.IsDigit(e.KeyChar) Or e.KeyChar = ChrW(8)) Then e.Handled = True
+        If Not (Char.IsDigit(e.KeyChar) Or e.KeyChar = ControlChars.Back) Then e.Handled = True
     End Sub
 
     ' A blank CPF issues the NFC-e without identifying the buyer.
@@ -20,7 +20,7 @@ Public Class FrmCPF
     End Sub
 
     Private Sub cmdCancelar_Click(sender As Object, e As EventArgs) Handles cmdCancelar.Click
-        ws_erro = "1"
+        ws_erro = 1
         EmitirSat = False
         Me.Close()
     End Sub

@@ -47,8 +47,7 @@ Public Class GerenciarXML
                DataGridView1.Rows(i.index).Cells("motivo").Value.ToString.Contains("INUTIL.") Then
             Else
                 chave = DataGridView1.Rows(i.index).Cells("chave").Value.trim
-                ' File.Copy does not create folders, so the monthly folder must already exist
-                ' before an XML is copied from PathResposta.
+                ' The month folder was created above, since File.Copy does not create folders.
                 If System.IO.File.Exists(tempPathXML & chave & "-nfe.xml") = False Then
                     If System.IO.File.Exists(PathResposta & "\" & chave & "-nfe.xml") Then
                         If VerificarXMLAutorizado(PathResposta & "\" & chave & "-nfe.xml") = False Then
@@ -121,10 +120,10 @@ Public Class GerenciarXML
     ''' include only rows whose flag is neither null nor "C".
     ''' </summary>
     Sub ListaFaturaPDF()
-        Dim empresas As New BLL.Empresa
+        Dim oEmpresa As New BLL.Empresa
         Dim empresa As New Model.Empresa
 
-        empresa = empresas.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
+        empresa = oEmpresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         Conexao = New OleDbConnection(ConnectionString)
 
 
@@ -154,10 +153,8 @@ Public Class GerenciarXML
         Dim Comando As OleDbCommand
         Dim tb As OleDbDataReader
         Comando = Conexao_Bco_Dados.CreateCommand()
-        Dim Texto_SQL As String
         Conexao_Bco_Dados.Open()
-        Texto_SQL = MySql
-        Comando.CommandText = Texto_SQL
+        Comando.CommandText = MySql
         tb = Comando.ExecuteReader()
 
         Me.Cursor = Cursors.WaitCursor
@@ -188,18 +185,18 @@ Public Class GerenciarXML
         Dim ydel As Integer
         status = True
         ydel = 41
-        Dim Produto As String
+        Dim LinhaCabeçalho As String
         If Dir(App_Path() & "\Imagens\Logo.jpg") <> "" Then
             Dim file As String = App_Path() & "\Imagens\Logo.jpg"
             page.AddCB_MM(30, 20, New RepImageMM(file, 50, 20))
         End If
         ydel = 10
-        page.AddCB_MM(5, New RepString(fpdnegrito, empresa.h))
-        Produto = Trim(empresa.Endereço) & "," & Trim(empresa.Numero) & " - " & Trim(empresa.Bairro) & " - " & Trim(empresa.Cidade) & " - " & Trim(empresa.Estado) & " CEP:" & Trim(empresa.Cep)
-        page.AddCB_MM(9, New RepString(fpdob, Produto))
-        Produto = "Fone: " & Trim(empresa.Fone)
+        page.AddCB_MM(5, New RepString(fpdnegrito, empresa.NomeEmpresa))
+        LinhaCabeçalho = Trim(empresa.Endereço) & "," & Trim(empresa.Numero) & " - " & Trim(empresa.Bairro) & " - " & Trim(empresa.Cidade) & " - " & Trim(empresa.Estado) & " CEP:" & Trim(empresa.Cep)
+        page.AddCB_MM(9, New RepString(fpdob, LinhaCabeçalho))
+        LinhaCabeçalho = "Fone: " & Trim(empresa.Fone)
         If Not IsDBNull(empresa.EndEntrega) Then
-            page.AddCB_MM(12, New RepString(fpdob, Produto & " e-mail: " & Trim(empresa.EndEntrega)))
+            page.AddCB_MM(12, New RepString(fpdob, LinhaCabeçalho & " e-mail: " & Trim(empresa.EndEntrega)))
         End If
         page.AddLT_MM(190, ydel, New RepString(fpdob, TimeOfDay))
         page.AddLT_MM(190, ydel + 5, New RepString(fpdob, Today))
@@ -327,14 +324,14 @@ Public Class GerenciarXML
     ''' shows a message and returns False.
     ''' </summary>
     Public Function VerificarXMLAutorizado(ByVal Path As String)
-        Dim xtemp As New NFe
+        Dim NotaXml As New NFe
         Try
             If File.Exists(Path) Then
-                xtemp.LoadXml(Path)
+                NotaXml.LoadXml(Path)
                 ' Returns False only when both the reason text and the status code differ; a match
                 ' on either one counts as authorized.
-                If xtemp.infProtNFe.xMotivo <> "Autorizado o uso da NF-e" And
-                    xtemp.infProtNFe.sCtat <> "100" Then Return False Else Return True
+                If NotaXml.infProtNFe.xMotivo <> "Autorizado o uso da NF-e" And
+                    NotaXml.infProtNFe.sCtat <> "100" Then Return False Else Return True
             Else
                 MsgBox("Arquivo não encontrado em: " & Path, MsgBoxStyle.Critical)
                 Exit Function
@@ -439,12 +436,10 @@ Public Class GerenciarXML
             mes = 12
             ano = ano - 1
         End If
-        Dim t As String = ""
         ' The text is built day first and CDate reads it with the current culture, which must use
         ' day/month/year order.
         Data1.Value = CDate("01" & "/" & Format(mes, "00") & "/" & ano)
-        t = Func_Ultimo_Dia_Mes(Data1.Value)
-        Data2.Value = CDate(t)
+        Data2.Value = Func_Ultimo_Dia_Mes(Data1.Value)
         Label2.Text = ""
         Filtrar()
         verificar()
@@ -493,8 +488,8 @@ Public Class GerenciarXML
         ' Builds a fixed-position text record. Field widths come from Mid limits and Space
         ' padding, so changing one length moves every field after it.
         ws_NOTFIS = "000"
-        ws_NOTFIS = ws_NOTFIS & Mid(empresas.h, 1, 35)
-        ws_NOTFIS = ws_NOTFIS & Mid(empresas.h, 1, 35)
+        ws_NOTFIS = ws_NOTFIS & Mid(empresas.NomeEmpresa, 1, 35)
+        ws_NOTFIS = ws_NOTFIS & Mid(empresas.NomeEmpresa, 1, 35)
         ws_NOTFIS = ws_NOTFIS & FormatDateTime(Today, DateFormat.ShortDate).Replace("/", "")
         ws_NOTFIS = ws_NOTFIS & FormatDateTime(TimeOfDay, DateFormat.ShortTime).Replace(":", "")
         ws_NOTFIS = ws_NOTFIS & "NOTDDMMHHMMS"
@@ -510,7 +505,7 @@ Public Class GerenciarXML
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Cep), 1, 9)
         ws_NOTFIS = ws_NOTFIS & "ESTADO=" & Mid(EliminaPontoseBarras(empresas.Estado), 1, 2)
         ws_NOTFIS = ws_NOTFIS & FormatDateTime(Today, DateFormat.ShortDate).Replace("/", "")
-        ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.h), 1, 40)
+        ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.NomeEmpresa), 1, 40)
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Ibge), 1, 2)
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Ibge), 1, 10)
         ws_NOTFIS = ws_NOTFIS & Space(67)
@@ -522,7 +517,7 @@ Public Class GerenciarXML
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Cep), 1, 9)
         ws_NOTFIS = ws_NOTFIS & "ESTADO=" & Mid(EliminaPontoseBarras(empresas.Estado), 1, 2)
         ws_NOTFIS = ws_NOTFIS & FormatDateTime(Today, DateFormat.ShortDate).Replace("/", "")
-        ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.h), 1, 40)
+        ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.NomeEmpresa), 1, 40)
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Ibge), 1, 2)
         ws_NOTFIS = ws_NOTFIS & Mid(EliminaPontoseBarras(empresas.Ibge), 1, 10)
         ws_NOTFIS = ws_NOTFIS & Space(67)

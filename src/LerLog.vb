@@ -19,18 +19,18 @@ Public Class LerLog
                 If ws_função = "Ativo" Then
                     str = objreader.ReadLine
                     If InStr(str, "OK") <> 0 Then
-                        ws_ok = "True"
+                        ws_ok = True
                         objreader.Close()
                         Exit Sub
                     Else
-                        ws_ok = "False"
+                        ws_ok = False
                     End If
                 End If
 
                 If ws_função = "Inutilização" Then
                     str = objreader.ReadLine
                     If InStr(str, "OK") <> 0 Then
-                        ws_ok = "True"
+                        ws_ok = True
                         ' Mid is 1-based, so starting at position 5 drops the first four
                         ' characters.
                         Xmotivo = Mid(str, 5, str.Length)
@@ -49,7 +49,7 @@ Public Class LerLog
                         objreader.Close()
                         Exit Sub
                     Else
-                        ws_ok = "False"
+                        ws_ok = False
                     End If
 
 
@@ -58,26 +58,26 @@ Public Class LerLog
                 If ws_função = "CNPJ" Then
                     str = objreader.ReadLine
                     If InStr(str, "OK") <> 0 Then
-                        ws_ok = "True"
+                        ws_ok = True
                         ' Takes fourteen characters from position 5, or fewer on a shorter line.
                         Xmotivo = Mid(str, 5, 14)
                         objreader.Close()
                         Exit Sub
                     Else
-                        ws_ok = "False"
+                        ws_ok = False
                     End If
                 End If
 
                 If ws_função = "Certificado" Then
                     str = objreader.ReadLine
                     If InStr(str, "OK") <> 0 Then
-                        ws_ok = "True"
+                        ws_ok = True
                         Xmotivo = Mid(str, 5, 10)
 
                         objreader.Close()
                         Exit Sub
                     Else
-                        ws_ok = "False"
+                        ws_ok = False
                     End If
 
                 End If

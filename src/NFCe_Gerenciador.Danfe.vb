@@ -9,7 +9,7 @@ Partial Public Class NFCe_Gerenciador
     Private Sub CriarPDF(ByVal Nomexml As String, ByVal chave As String)
         txtMensagens.Text = txtMensagens.Text & "Gerando PDF..." & vbCrLf
         Me.Show()
-        MeuLogObs2.log(Now & " - Gerando PDF. " & Err.Description, App_Path() & "LogPedidosServer.dat")
+        log(Now & " - Gerando PDF. " & Err.Description, App_Path() & "LogPedidosServer.dat")
 
         '    caminho xml Nota a ser impressa
         NomeArquivo = PathResposta & "\" & ws_chave & "-nfe.xml"
@@ -70,7 +70,7 @@ Partial Public Class NFCe_Gerenciador
     End Sub
     Public Sub ImprimirDanfe()
 
-        MeuLogObs2.log(Now & " - Iniciando impressão da Nota " & ListadePedidos(0).número, App_Path() & "LOGCaixa.dat")
+        log(Now & " - Iniciando impressão da Nota " & ListadePedidos(0).número, App_Path() & "LOGCaixa.dat")
         Me.Cursor = Cursors.WaitCursor
         '    caminho xml Nota a ser impressa
         NomeArquivo = PathResposta & "\" & ws_chave & "-nfe.xml"
@@ -122,7 +122,7 @@ Partial Public Class NFCe_Gerenciador
         If Dir(PathPDF & "\" & ws_chave & "-nfe.pdf", FileAttribute.Normal) <> "" Then
             Try
                 FileCopy(PathPDF & "\" & ws_chave & "-nfe.pdf", CaminhoArquivoSalvarPDF & ws_chave & "-nfe.pdf")
-                MeuLogObs2.log(Now & " - PDF copiado para pasta autorizados.", App_Path() & "LOGCaixa.dat")
+                log(Now & " - PDF copiado para pasta autorizados.", App_Path() & "LOGCaixa.dat")
             Catch ex As Exception
                 txtMensagens.Text = txtMensagens.Text & " - PDF não copiado para pasta \NFC-e\PDF\" & vbCrLf
             End Try
@@ -133,7 +133,7 @@ Partial Public Class NFCe_Gerenciador
         ' way: ProcessarNotaACBR copies it before calling this, and the copy below repeats it.
         If UCase(Trim(Fu_le_Meuini("Caixa", "ImprimirDanfe", 3))) <> "N" Then
             txtMensagens.Text = txtMensagens.Text & " - Imprimindo Danfe..." & vbCrLf
-            MeuLogObs2.log(Now & " - Imprimindo Danfe...", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Imprimindo Danfe...", App_Path() & "LOGCaixa.dat")
             ' Nothing in this method sets ws_ok back to True, so the check after the reply depends
             ' on LerLinha.LerLinhalog doing it.
             ws_ok = False
@@ -164,7 +164,7 @@ Partial Public Class NFCe_Gerenciador
 
             LerLinha.LerLinhalog(PathSaiNfe)
             If ws_ok Then
-                MeuLogObs2.log(Now & " - Danfe Impresso.", App_Path() & "LOGCaixa.dat")
+                log(Now & " - Danfe Impresso.", App_Path() & "LOGCaixa.dat")
             End If
             LimparLog.log(PathSaiNfe)
 
@@ -187,7 +187,7 @@ Partial Public Class NFCe_Gerenciador
                 If Not VerificarXMLAutorizado(PathResposta & "\" & Nomexml) Then
                     MsgBox("Arquivo XML não autorizado, não copiado para pasta Autorizadas:  " & PathResposta & "\" & Nomexml)
                     txtMensagens.Text = txtMensagens.Text & " - Arquivo XML não autorizado, não copiado para pasta Autorizadas: " & PathResposta & "\" & Nomexml & vbCrLf
-                    MeuLogObs2.log(Now & " - Arquivo XML não autorizado, não copiado para pasta Autorizadas: " & PathResposta & "\" & Nomexml, App_Path() & "LOGCaixa.dat")
+                    log(Now & " - Arquivo XML não autorizado, não copiado para pasta Autorizadas: " & PathResposta & "\" & Nomexml, App_Path() & "LOGCaixa.dat")
                     Exit Sub
                 End If
             End If
@@ -198,7 +198,7 @@ Partial Public Class NFCe_Gerenciador
 
 
         txtMensagens.Text = txtMensagens.Text & " - Copiando XML Autorizado: " & vbCrLf
-        MeuLogObs2.log(Now & " - Copiando XML Autorizado. ", App_Path() & "LOGCaixa.dat")
+        log(Now & " - Copiando XML Autorizado. ", App_Path() & "LOGCaixa.dat")
 
         Dim PathXMLautorizados As String = ""
 
@@ -216,24 +216,24 @@ Partial Public Class NFCe_Gerenciador
 
             FileCopy(PathResposta & "\" & Nomexml, PathXMLautorizados & Nomexml)
             txtMensagens.Text = txtMensagens.Text & " - Arquivo XML Copiado para a pasta Enviadas." & vbCrLf
-            MeuLogObs2.log(Now & " - Arquivo XML Copiado para a pasta Enviadas.", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Arquivo XML Copiado para a pasta Enviadas.", App_Path() & "LOGCaixa.dat")
         Catch ex As Exception
             txtMensagens.Text = txtMensagens.Text & Now() & " - Erro Durante Envio do XML para Pasta Enviadas: " & Err.Description & vbCrLf
-            MeuLogObs2.log(Now & " - Erro Durante Envio do XML para Pasta Enviadas. " & Err.Description, App_Path() & "LOGCaixa.dat")
+            log(Now & " - Erro Durante Envio do XML para Pasta Enviadas. " & Err.Description, App_Path() & "LOGCaixa.dat")
         End Try
 
         Me.Cursor = Cursors.Default
     End Sub
     Public Function VerificarXMLAutorizado(Path As String)
 
-        Dim _NfeCanc As New NFe
+        Dim NotaXml As New NFe
         'verifica o arquivos no diretório de saida
         Try
             If File.Exists(Path) Then
-                _NfeCanc.LoadXml(Path)
+                NotaXml.LoadXml(Path)
                 ' Returns False only when the reason text and the status code both differ from the
                 ' authorized values; an XML matching either one alone is treated as authorized.
-                If _NfeCanc.infProtNFe.xMotivo <> "Autorizado o uso da NF-e" And _NfeCanc.infProtNFe.sCtat <> "100" Then
+                If NotaXml.infProtNFe.xMotivo <> "Autorizado o uso da NF-e" And NotaXml.infProtNFe.sCtat <> "100" Then
                     Return False
                 End If
 

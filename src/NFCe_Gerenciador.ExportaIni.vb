@@ -7,7 +7,7 @@ Partial Public Class NFCe_Gerenciador
 
     Public Function ExportaSimplesINI(ByVal NúmeroDaNota As String) As Object
         Decimais = 2
-        Dim ws_el As Integer
+        Dim ws_NumPag As Integer
         Dim ws_totalNotaItem, ws_ValorProduto As Decimal
         Dim ws_indPag As String
         Dim ide_finNFe As Integer = 1
@@ -15,22 +15,22 @@ Partial Public Class NFCe_Gerenciador
         Dim ws_ImpostoFederal As Decimal
         Dim dest_Fone As String
         Dim ws_Rpa As Decimal
-        Dim ws_IcmsDesonerado As Decimal
+        Dim ws_TotalCredICMSSN As Decimal
         Dim ws_Prod_EAN As String
         Dim sequencia, ws_SerieNfe As Integer
         Dim Prod_CFOP As String
-        Dim ws_total, vcalc3 As Decimal
+        Dim ws_total, ws_TotalNotaCalculado As Decimal
         Dim txt_versao As String
         Dim ide_tpEmis As Integer
         Dim ws_verProc As String
-        Dim soma_RateioFrete, ws_RateioDespesas, ws_desconto, ws_valoriss, ICM_Aliq_ICM, ws_BaseServicos As Decimal
+        Dim ws_RateioFrete, ws_RateioDespesas, ws_desconto, ws_BaseIcmsOpPropria, ICM_Aliq_ICM, ws_BaseCredICMSSN As Decimal
         Dim sit_tributaria, ws_Stribipi As String
         Dim ws_totalCalculado, ws_totalNotaDireto, ws_aRecolherPis, ws_aRecolherCofins As Decimal
         Dim ws_ObsImpostos As String = ""
         Dim ws_RegistraPis, ws_RegistraCofins, ws_ProdCod As String
-        Dim valorDesconto As Decimal
+        Dim ws_vCredICMSSN As Decimal
         Dim item, ws_i As Integer
-        Dim ws_Aliq_PisProduto, ws_Aliq_Cofins As String
+        Dim ws_Aliq_Pis, ws_Aliq_Cofins As String
         Dim ICMS_Qtrib As String
         Dim val_pis, val_cofins As Decimal
         Dim ws_Ibge, ws_ibgeEstado As String
@@ -82,7 +82,7 @@ Partial Public Class NFCe_Gerenciador
                 txt_versao = "4.00"
                 ws_verProc = "2.0"
                 ide_tpEmis = 1
-                soma_RateioFrete = 0
+                ws_RateioFrete = 0
                 ws_total = 0
                 ws_desconto = Fatura.Desconto
                 Prod_CFOP = Mid(RetornaNúmero(Fatura.Natureza), 1, 4)
@@ -92,9 +92,9 @@ Partial Public Class NFCe_Gerenciador
                 Else
                     ICM_Aliq_ICM = 0
                 End If
-                ' vcalc3 = products + IPI + ST + freight − discount. For example, 100 + 5 + 3 + 2
+                ' ws_TotalNotaCalculado = products + IPI + ST + freight − discount. For example, 100 + 5 + 3 + 2
                 ' − 10 = 100.
-                vcalc3 = Format((Fatura.TotalProdutos + Fatura.ValorIpi + Fatura.IcmSubst + Fatura.Frete) - ws_desconto, "")
+                ws_TotalNotaCalculado = Format((Fatura.TotalProdutos + Fatura.ValorIpi + Fatura.IcmSubst + Fatura.Frete) - ws_desconto, "")
                 If Not IsDBNull(Trim(Empresa.Ibge)) Then
                     ws_Ibge = Trim(Empresa.Ibge)
                     ' The first two digits of the IBGE municipality code are the state code,
@@ -171,7 +171,7 @@ Partial Public Class NFCe_Gerenciador
                 ws_linha = ws_linha & "IM=" & vbCrLf
                 ws_linha = ws_linha & "CNAE =" & vbCrLf
                 ' The company name is limited to 60 characters.
-                ws_linha = ws_linha & "xNome=" & Mid(Empresa.h, 1, 60) & vbCrLf
+                ws_linha = ws_linha & "xNome=" & Mid(Empresa.NomeEmpresa, 1, 60) & vbCrLf
                 ws_linha = ws_linha & "xFant=" & Empresa.Fantasia & vbCrLf
                 ws_linha = ws_linha & "CRT=" & Empresa.Regime & vbCrLf
                 ws_linha = ws_linha & "xLgr=" & SubstituiAcentos(Empresa.Endereço) & vbCrLf
@@ -226,7 +226,7 @@ Partial Public Class NFCe_Gerenciador
                 Else
                     ws_linha = ws_linha & "Email=" & Trim(Cliente.Email) & vbCrLf
                 End If
-                ' Code 202 adds the ST value and code 203 adds the ST base into ws_valoriss, which
+                ' Code 202 adds the ST value and code 203 adds the ST base into ws_BaseIcmsOpPropria, which
                 ' feeds the own-operation message after the loop.
                 ws_linha = ws_linha & "xLgr=" & Mid(Trim(SubstituiAcentos(Endereço.Rua)) & " ", 1, 60) & vbCrLf
                 ' A blank street number is sent as S/N.
@@ -251,17 +251,17 @@ Partial Public Class NFCe_Gerenciador
 
                 ws_linha = ws_linha & "fone =" & dest_Fone & vbCrLf
                 ws_linha = ws_linha & vbCrLf
-                ws_valoriss = 0
+                ws_BaseIcmsOpPropria = 0
                 sequencia = 0
-                ws_IcmsDesonerado = 0
+                ws_TotalCredICMSSN = 0
                 ws_totalCalculado = 0
                 ws_totalNotaDireto = 0
                 ws_aRecolherPis = 0
                 ws_aRecolherCofins = 0
-                ws_BaseServicos = 0
-                ws_valoriss = 0
-                valorDesconto = 0
-                ws_IcmsDesonerado = 0
+                ws_BaseCredICMSSN = 0
+                ws_BaseIcmsOpPropria = 0
+                ws_vCredICMSSN = 0
+                ws_TotalCredICMSSN = 0
                 ' This blocks the form's thread for two seconds before the item loop.
                 Threading.Thread.Sleep(2000)
                 ws_DescontoTotal = 0
@@ -280,7 +280,7 @@ Partial Public Class NFCe_Gerenciador
                     End If
                     ' Freight share, discount and other expenses are overwritten for each item,
                     ' not summed.
-                    soma_RateioFrete = ListaItensNota(item).rateioFrete
+                    ws_RateioFrete = ListaItensNota(item).rateioFrete
                     ws_desconto = ListaItensNota(item).desconto
                     ws_RateioDespesas = ListaItensNota(item).RateioDespesas
                     ' Only items with a positive quantity count toward ws_total and
@@ -411,7 +411,7 @@ Partial Public Class NFCe_Gerenciador
                     ws_linha = ws_linha & "vDesc=" & TrocaPontoVirgula(Format(ListaItensNota(item).desconto, "0.0000")) & vbCrLf
                     ' vFrete and vOutro are written with the Decimal's default text, so the
                     ' decimal separator follows the current culture.
-                    ws_linha = ws_linha & "vFrete=" & soma_RateioFrete & vbCrLf
+                    ws_linha = ws_linha & "vFrete=" & ws_RateioFrete & vbCrLf
                     ws_linha = ws_linha & "vSeguro=" & 0 & vbCrLf
                     ws_linha = ws_linha & "vSeg=" & 0 & vbCrLf
                     ws_linha = ws_linha & "vOutro=" & ws_RateioDespesas & vbCrLf
@@ -448,29 +448,29 @@ Partial Public Class NFCe_Gerenciador
                     ' character 1 the origin. For example, "0101" means origin 0 and code 101. In
                     ' case 101 the credit is (Total + freight share) * RPA / 100, rounded to 2
                     ' places. For example, (100 + 10) * 1.5 / 100 = 1.65. That value goes into
-                    ' ws_IcmsDesonerado and valorDesconto. Setting PermitirICMS = S skips the
+                    ' ws_TotalCredICMSSN and ws_vCredICMSSN. Setting PermitirICMS = S skips the
                     ' credit.
                     Select Case Mid(ListaItensNota(item).Sittributária, 2, 3)
                         Case "101"
                             If Fu_le_Meuini("NotaFiscal", "PermitirICMS", 3).Trim.ToUpper = "S" Then Exit Select
                             If Trim(Fu_le_Meuini("NotaFiscal", "RPA", 5)) <> "" Then
-                                valorDesconto = FormatNumber(((ListaItensNota(item).Total + soma_RateioFrete) * ws_Rpa) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                                ws_IcmsDesonerado = ws_IcmsDesonerado + valorDesconto
-                                ws_BaseServicos = ws_BaseServicos + ListaItensNota(item).Total + soma_RateioFrete
+                                ws_vCredICMSSN = FormatNumber(((ListaItensNota(item).Total + ws_RateioFrete) * ws_Rpa) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                                ws_TotalCredICMSSN = ws_TotalCredICMSSN + ws_vCredICMSSN
+                                ws_BaseCredICMSSN = ws_BaseCredICMSSN + ListaItensNota(item).Total + ws_RateioFrete
                             Else
                                 MsgBox("Percentual de Aproveitamento de ICMS Inválido, Verificar RPA.", MsgBoxStyle.Critical)
                             End If
                         Case "102"
                         Case "201"
                             If Fu_le_Meuini("NotaFiscal", "PermitirICMS", 3).Trim.ToUpper = "S" Then Exit Select
-                            valorDesconto = FormatNumber(((ListaItensNota(item).Total + soma_RateioFrete) * ws_Rpa) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
-                            ws_IcmsDesonerado = ws_IcmsDesonerado + valorDesconto
-                            ws_BaseServicos = ws_BaseServicos + ListaItensNota(item).Total + soma_RateioFrete
+                            ws_vCredICMSSN = FormatNumber(((ListaItensNota(item).Total + ws_RateioFrete) * ws_Rpa) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                            ws_TotalCredICMSSN = ws_TotalCredICMSSN + ws_vCredICMSSN
+                            ws_BaseCredICMSSN = ws_BaseCredICMSSN + ListaItensNota(item).Total + ws_RateioFrete
                             ws_totalCalculado = FormatNumber(ws_totalCalculado + ListaItensNota(item).ValorIcmsSubst, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
                         Case "202"
-                            ws_valoriss = ws_valoriss + ListaItensNota(item).ValorIcmsSubst
+                            ws_BaseIcmsOpPropria = ws_BaseIcmsOpPropria + ListaItensNota(item).ValorIcmsSubst
                         Case "203"
-                            ws_valoriss = ws_valoriss + ListaItensNota(item).BaseIcmsSubst
+                            ws_BaseIcmsOpPropria = ws_BaseIcmsOpPropria + ListaItensNota(item).BaseIcmsSubst
                             ws_totalCalculado = FormatNumber(ws_totalCalculado + ListaItensNota(item).ValorIcmsSubst, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
                         Case "500"
                         Case "900"
@@ -549,12 +549,12 @@ Partial Public Class NFCe_Gerenciador
                         ws_linha = ws_linha & "pCredSN=" & vbCrLf
                         ws_linha = ws_linha & "vCredICMSSN=" & vbCrLf
                     Else
-                        ' pCredSN is the RPA percentage and vCredICMSSN is whatever valorDesconto
+                        ' pCredSN is the RPA percentage and vCredICMSSN is whatever ws_vCredICMSSN
                         ' holds at this point. It is written only for code 101 and only when the
                         ' company regime is not 3.
                         If Mid(ListaItensNota(item).Sittributária, 2, 3) = "101" Then
                             ws_linha = ws_linha & "pCredSN=" & ws_Rpa & vbCrLf
-                            ws_linha = ws_linha & "vCredICMSSN=" & valorDesconto & vbCrLf
+                            ws_linha = ws_linha & "vCredICMSSN=" & ws_vCredICMSSN & vbCrLf
                         Else
                             ws_linha = ws_linha & "pCredSN=" & vbCrLf
                             ws_linha = ws_linha & "vCredICMSSN=" & vbCrLf
@@ -598,14 +598,14 @@ Partial Public Class NFCe_Gerenciador
                     ' PIS section, but the blank separator line is still added.
                     If Trim(Fu_le_Meuini("Produtos", "pis", 10)) <> "" Then
                         If ws_RegistraPis = "S" Then
-                            ws_Aliq_PisProduto = Trim(Fu_le_Meuini("NotaFiscal", "pis", 10))
-                            If ws_Aliq_PisProduto.Trim = "" Then
+                            ws_Aliq_Pis = Trim(Fu_le_Meuini("NotaFiscal", "pis", 10))
+                            If ws_Aliq_Pis.Trim = "" Then
                                 MsgBox("Verificar aliquota de PIS/Cofins.", MsgBoxStyle.Critical)
-                                ws_Aliq_PisProduto = 0
+                                ws_Aliq_Pis = 0
                             Else
                                 ' val_pis is computed here, but the file and the running total use
                                 ' the item's stored ValPis.
-                                val_pis = FormatNumber((ListaItensNota(item).Total * ws_Aliq_PisProduto) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
+                                val_pis = FormatNumber((ListaItensNota(item).Total * ws_Aliq_Pis) / 100, 2, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault)
                                 ws_aRecolherPis = ws_aRecolherPis + ListaItensNota(item).ValPis
                                 ws_linha = ws_linha & "[PIS" & Format(item + 1, "000") & "]" & vbCrLf
                                 ws_linha = ws_linha & "CST =" & ListaItensNota(item).CSTPis & vbCrLf
@@ -629,7 +629,7 @@ Partial Public Class NFCe_Gerenciador
                                             ws_linha = ws_linha & "vBC =" & TrocaPontoVirgula(Format(ListaItensNota(item).Total - ListaItensNota(item).desconto, "0.00")) & vbCrLf
                                         End If
                                     End If
-                                    ws_linha = ws_linha & "pPIS =" & ws_Aliq_PisProduto & vbCrLf
+                                    ws_linha = ws_linha & "pPIS =" & ws_Aliq_Pis & vbCrLf
                                     ws_linha = ws_linha & "qBCProd =" & vbCrLf
                                     ws_linha = ws_linha & "vAliqProd =" & vbCrLf
                                     ws_linha = ws_linha & "vPIS =" & TrocaPontoVirgula(Format(ListaItensNota(item).ValPis, "0.00")) & vbCrLf
@@ -643,7 +643,7 @@ Partial Public Class NFCe_Gerenciador
                             End If
                             ws_linha = ws_linha & vbCrLf
                         Else
-                            ws_Aliq_PisProduto = 0
+                            ws_Aliq_Pis = 0
                             ws_aRecolherPis = 0
                         End If
                         If ws_RegistraCofins = "S" Then
@@ -840,16 +840,16 @@ Partial Public Class NFCe_Gerenciador
                 ' frmFormasPagtoDireto instead.
                 caixax = Ocaixa.ConsultarcaixaPorDocumento(ListadePedidos(0).número)
                 If caixax Is Nothing Then
-                    ws_el = 0
+                    ws_NumPag = 0
                     For Each Row As DataGridViewRow In frmFormasPagtoDireto.dgvFormasPagto_Direto.Rows
                         Dim ws_colx As Integer = 0
                         ' Rows whose value cell reads "0,00" or "0" are skipped. PAG sections are
                         ' numbered only over the rows kept, so the numbering has no gaps.
                         If Row.Cells(1).Value <> "0,00" Then
                             If Row.Cells(1).Value <> "0" Then
-                                ws_el = ws_el + 1
+                                ws_NumPag = ws_NumPag + 1
                                 ws_colx = ws_colx + 1
-                                ws_linha = ws_linha & "[PAG" & Format(ws_el, "000") & "]" & vbCrLf
+                                ws_linha = ws_linha & "[PAG" & Format(ws_NumPag, "000") & "]" & vbCrLf
                                 If Row.Cells(0).Value = "DINHEIRO" Then
                                     ws_linha = ws_linha & "tpag =01" & vbCrLf
                                     ' FormatNumber groups thousands by culture, and the Replace
@@ -972,12 +972,12 @@ Partial Public Class NFCe_Gerenciador
                 ws_linha = ws_linha & vbCrLf
                 ' The message shows the base and base * state rate / 100. For example, 200 at 18%
                 ' gives 36.00. MensagemOperacaoPropria = N suppresses it.
-                If Val(ws_valoriss) > 0 Then
+                If Val(ws_BaseIcmsOpPropria) > 0 Then
                     If Trim(Fu_le_Meuini("notafiscal", "MensagemOperacaoPropria", 3)) = "N" Then
                     Else
-                        If Val(ws_valoriss) > 0 Then
-                            Obs = Obs & " Base de ICMS = R$ " & Format(ws_valoriss, "##0.00") & " "
-                            Obs = Obs & " ICMS Op.Propria = R$ " & Format(((ws_valoriss * ICM_Aliq_ICM) / 100), "##.00")
+                        If Val(ws_BaseIcmsOpPropria) > 0 Then
+                            Obs = Obs & " Base de ICMS = R$ " & Format(ws_BaseIcmsOpPropria, "##0.00") & " "
+                            Obs = Obs & " ICMS Op.Propria = R$ " & Format(((ws_BaseIcmsOpPropria * ICM_Aliq_ICM) / 100), "##.00")
                         End If
                     End If
                 End If
@@ -1016,8 +1016,8 @@ Partial Public Class NFCe_Gerenciador
                     Fatura.TotalNota = Fatura.TotalProdutos
                 End If
                 ws_totalNotaItem = 0
-                ws_ValorProduto = ws_ValorProduto + vcalc3
-                ws_el = ws_el + 1
+                ws_ValorProduto = ws_ValorProduto + ws_TotalNotaCalculado
+                ws_NumPag = ws_NumPag + 1
                 ' The text is handed to LogSefaz.log under App_Path\NFE, so note 01000123 goes to
                 ' NFE\01000123.txt. On failure a message is shown, and ws_erro is reset to 0
                 ' either way.

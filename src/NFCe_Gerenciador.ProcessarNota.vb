@@ -6,7 +6,7 @@ Partial Public Class NFCe_Gerenciador
     ''' as a null value.
     ''' </summary>
     Private Shared Function TextoSql(valor As Object) As String
-        Return CStr("" & valor)
+        Return "" & valor
     End Function
 
     '-----------------------------------------------------------------------------
@@ -71,7 +71,7 @@ Partial Public Class NFCe_Gerenciador
 
                 txtMensagens.Text = txtMensagens.Text & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description & vbCrLf
                 MsgBox("Erro: " & Err.Description)
-                MeuLogObs2.log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
+                log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
 
             End Try
 
@@ -89,7 +89,7 @@ Partial Public Class NFCe_Gerenciador
 
                 txtMensagens.Text = txtMensagens.Text & " - " & Xmotivo & vbCrLf
 
-                MeuLogObs2.log(Now & " - Erro: " & Xmotivo, App_Path() & "LOGCaixa.dat")
+                log(Now & " - Erro: " & Xmotivo, App_Path() & "LOGCaixa.dat")
                 MeuLog.log(String.Format(Now & " - PDV - Erro ao Crir arquivo txt " & Err.Description & " " & ModuloSAT.NumPedido), App_Path() & "LOGCaixa.dat")
                 Me.Refresh()
                 Exit Sub
@@ -121,7 +121,7 @@ Partial Public Class NFCe_Gerenciador
         If ws_ok = False Then
             Me.Cursor = Cursors.Default
             txtMensagens.Text = txtMensagens.Text & " - Erro ao Assinar. " & Xmotivo & vbCrLf
-            MeuLogObs2.log(Now & " - Erro ao Assinar.", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Erro ao Assinar.", App_Path() & "LOGCaixa.dat")
             Me.Refresh()
             Exit Sub
         Else
@@ -153,11 +153,11 @@ Partial Public Class NFCe_Gerenciador
         ' A failed validation is only reported here. The flow still goes on to send.
         If ws_ok = False Then
             txtMensagens.Text = txtMensagens.Text & " - Erro ao Validar." & vbCrLf
-            MeuLogObs2.log(Now & " - Erro ao Validar.", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Erro ao Validar.", App_Path() & "LOGCaixa.dat")
 
         Else
             txtMensagens.Text = txtMensagens.Text & " - Nota Validada." & vbCrLf
-            MeuLogObs2.log(Now & " - Nota Validada.", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Nota Validada.", App_Path() & "LOGCaixa.dat")
 
             'GRAVAR CPF NA TABELA PEDIDOS
 
@@ -177,7 +177,7 @@ Partial Public Class NFCe_Gerenciador
 
                 txtMensagens.Text = txtMensagens.Text & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description & vbCrLf
                 MsgBox("Erro: " & Err.Description)
-                MeuLogObs2.log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
+                log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
 
             End Try
 
@@ -220,10 +220,10 @@ Partial Public Class NFCe_Gerenciador
             Me.Refresh()
 
             MsgBox("Rejeição: " & Xmotivo, MsgBoxStyle.Critical)
-            MeuLogObs2.log(Now & " - Nota Fiscal Rejeitada: " & Xmotivo, App_Path() & "LOGCaixa.dat")
+            log(Now & " - Nota Fiscal Rejeitada: " & Xmotivo, App_Path() & "LOGCaixa.dat")
 
             txtMensagens.Text = txtMensagens.Text & " - Atualizando Informações em Fatura(Rejeitada)...." & vbCrLf
-            MeuLogObs2.log(Now & " - Atualizando Informações em Fatura(Rejeitada)....", App_Path() & "LOGCaixa.dat")
+            log(Now & " - Atualizando Informações em Fatura(Rejeitada)....", App_Path() & "LOGCaixa.dat")
 
             ' The shared connection is closed and a new one replaces it before the rejection is
             ' stored.
@@ -259,7 +259,7 @@ Partial Public Class NFCe_Gerenciador
             Catch ex As Exception
                 txtMensagens.Text = txtMensagens.Text & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description & vbCrLf
 
-                MeuLogObs2.log(Now & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description, App_Path() & "LOGCaixa.dat")
+                log(Now & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description, App_Path() & "LOGCaixa.dat")
 
             End Try
 
@@ -284,7 +284,7 @@ Partial Public Class NFCe_Gerenciador
 
                 txtMensagens.Text = txtMensagens.Text & " - Erro Atualizando Informações em Fatura(Rejeitada): " & Err.Description & vbCrLf
                 MsgBox("Erro: " & Err.Description)
-                MeuLogObs2.log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
+                log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
 
             End Try
             Me.Refresh()
@@ -311,12 +311,12 @@ Partial Public Class NFCe_Gerenciador
             txtMensagens.Text = txtMensagens.Text & " - Nota autorizada..." & vbCrLf
             Me.Show()
 
-            MeuLogObs2.log(Now & " - Nota Autorizada " & Xmotivo, App_Path() & "LOGCaixa.dat")
+            log(Now & " - Nota Autorizada " & Xmotivo, App_Path() & "LOGCaixa.dat")
             Me.Refresh()
 
         End If
 
-        MeuLogObs2.log(Now & " - Atualizando Informações em Fatura....", App_Path() & "LOGCaixa.dat")
+        log(Now & " - Atualizando Informações em Fatura....", App_Path() & "LOGCaixa.dat")
 
         Conexao.Close()
         Conexao = New OleDb.OleDbConnection(ConnectionString)
@@ -345,7 +345,7 @@ Partial Public Class NFCe_Gerenciador
         Catch ex As Exception
             txtMensagens.Text = txtMensagens.Text & " - Erro atualizando informações em Fatura: " & Err.Description & vbCrLf
             MsgBox("Erro: " & Err.Description)
-            MeuLogObs2.log(Now & " - Erro Atualizando Informações em Fatura: " & Err.Description, App_Path() & "LOGCaixa.dat")
+            log(Now & " - Erro Atualizando Informações em Fatura: " & Err.Description, App_Path() & "LOGCaixa.dat")
 
         End Try
 
@@ -364,7 +364,7 @@ Partial Public Class NFCe_Gerenciador
 
         Catch ex As Exception
             MsgBox("Erro: " & Err.Description)
-            MeuLogObs2.log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
+            log(Now & " - Erro Atualizando Informações em Pedidos: " & ListadePedidos.Item(0).número & " " & Err.Description, App_Path() & "LOGCaixa.dat")
         End Try
 
         Fatura.Recibo = Recibo

@@ -160,8 +160,7 @@ Partial Public Class NFCe_Gerenciador
         Ws_impostoIBPT = 0
         Ws_TotalimpostoIBPT = 0
 
-        ' ws_cpf goes through CStr because Gerar_NFCe takes the buyer's tax ID as a string.
-        Gerar_NFCe(NúmeroDoPedido, CStr(ws_cpf))
+        Gerar_NFCe(NúmeroDoPedido, ws_cpf)
         ' Closing here, inside Load, means the window only shows progress while Gerar_NFCe runs.
         ' ControlBox is off, so this is the only way the form closes.
         Me.Close()

@@ -71,7 +71,7 @@ Public Class TelaRecebimento
         Next
         For Each Ln As DataGridViewRow In DataGridViewTelaRecebimento.Rows
             If CDec(Ln.Cells(1).Value) <> 0 Then
-                If Not Lançamentos.LancarCaixa(Caixa.DataDoCaixa.Value.Date, Ln.Cells(0).Value, CStr(UltimoPedido), CDec(Ln.Cells(1).Value), obs) Then Exit Sub
+                If Not Lançamentos.LancarCaixa(Caixa.DataDoCaixa.Value.Date, Ln.Cells(0).Value, UltimoPedido, CDec(Ln.Cells(1).Value), obs) Then Exit Sub
             End If
         Next
 

@@ -78,8 +78,8 @@ Public Class cCarregaDados
         mVariaveisConfig.Cab3 = Fu_le_Meuini("Pedido", "CabPed3 ", 100)
         mVariaveisConfig.Cab4 = Fu_le_Meuini("Pedido", "CabPed4 ", 100)
         mVariaveisConfig.Cab5 = Fu_le_Meuini("Pedido", "CabPed5 ", 100)
-        ' A single space, not an empty string, is written and kept so the header counts as set.
-        ' The header text boxes then show that space.
+        ' A single space, not an empty string, is written and kept for this load, and the header
+        ' text boxes show that space. Read back, it is trimmed to "" and written again.
         If mVariaveisConfig.Cab1 = "" Then
             WritePrivateProfileString("Pedido", "CabPed1", " ", ArquivoIni)
             mVariaveisConfig.Cab1 = " "
@@ -186,8 +186,8 @@ Public Class cCarregaDados
 
     ''' <summary>
     ''' Fills the fiscal receipt tab from mVariaveisConfig, so CarregaVariaveisCupomFiscal and SAT
-    ''' must run first. A flag ticks its box only when it is exactly an uppercase "S"; "s" or " S"
-    ''' leaves the box unchecked.
+    ''' must run first. A flag ticks its box only when it is an uppercase "S"; "s" leaves the box
+    ''' unchecked.
     ''' </summary>
     Sub PreenchendoDadosAbas_CFe()
         With frmConfigCaixa
@@ -292,8 +292,7 @@ Public Class cCarregaDados
     End Sub
     ''' <summary>
     ''' Fills the SAT tab. Most flags here are read straight from the file instead of from
-    ''' mVariaveisConfig, and they match "S" or "s". A value with spaces around it doesn't match,
-    ''' because it isn't trimmed.
+    ''' mVariaveisConfig, and they match "S" or "s".
     ''' </summary>
     Sub PreenchendoDadosAbas_SAT()
         With frmConfigCaixa

@@ -10,7 +10,7 @@ Public Class frmCpfCnpj
 
     ' Only digits and Backspace are typed in.
     Private Sub txtCpfCnpj_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtCpfCnpj.KeyPress
-        If Not (Char.IsDigit(e.KeyChar) Or e.KeyChar = ChrW(8)) Then e.Handled = True
+        If Not (Char.IsDigit(e.KeyChar) Or e.KeyChar = ControlChars.Back) Then e.Handled = True
     End Sub
 
     Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click

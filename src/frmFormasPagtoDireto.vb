@@ -128,7 +128,7 @@ Public Class frmFormasPagtoDireto
 
     Private Sub dgvFormasPagto_Direto_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvFormasPagto_Direto.CellClick
         Dim Valor As Decimal = 0
-        Dim LinhaValorZerado As Integer = Integer.Parse(0)
+        Dim LinhaValorZerado As Integer = 0
 
         ' Busca o Valor da Linha ativa
         For Each Li As DataGridViewRow In dgvFormasPagto_Direto.Rows
@@ -253,7 +253,7 @@ Public Class frmFormasPagtoDireto
     ''' <remarks></remarks>
     Public Sub movimentaValorUP()
         Dim Valor As Decimal = 0
-        Dim LinhaValorZerado As Integer = Integer.Parse(0)
+        Dim LinhaValorZerado As Integer = 0
 
         ' Busca o Valor da Linha ativa
         For Each Li As DataGridViewRow In dgvFormasPagto_Direto.Rows
@@ -286,7 +286,7 @@ Public Class frmFormasPagtoDireto
     ''' <remarks></remarks>
     Public Sub movimentaValorDown()
         Dim Valor As Decimal = 0
-        Dim LinhaValorZerado As Integer = Integer.Parse(0)
+        Dim LinhaValorZerado As Integer = 0
 
         ' Busca o Valor da Linha ativa
         For Each Li As DataGridViewRow In dgvFormasPagto_Direto.Rows
@@ -408,8 +408,7 @@ Public Class frmFormasPagtoDireto
         ' one to DescFormaPagto. Valor(indice) is paired with DescFormaPagto(indice) by position,
         ' so the two lists must keep the same order.
 
-        Dim Tot1 As Integer = DescFormaPagto.Count - 1
-        For indice As Integer = 0 To Tot1
+        For indice As Integer = 0 To DescFormaPagto.Count - 1
             ' Busca último lançamento (dentro do for para sair sempre registro com 1 a mais)
             Try
                 ' The maximum is read again on each pass so every row written gets the next
@@ -458,8 +457,8 @@ Public Class frmFormasPagtoDireto
                     Parametros.Add(ConverteDataSQL(Caixa.DataDoCaixa.Value))
                     Parametros.Add(ConverteDataSQL(Caixa.DataDoCaixa.Value))
                     Parametros.Add(DescFormaPagto(indice))
-                    Parametros.Add(CStr(UltimoPedido))
-                    Parametros.Add(CStr(UltimoPedido))
+                    Parametros.Add(UltimoPedido)
+                    Parametros.Add(UltimoPedido)
                     ' The Decimal is turned into text and its comma swapped for a dot. For
                     ' example, 12,50 is sent as "12.50".
                     Parametros.Add(Replace(Valor(indice), ",", "."))
@@ -521,7 +520,7 @@ Public Class frmFormasPagtoDireto
 
             If Conexao.State = ConnectionState.Closed Then Conexao.Open()
             cmd = New OleDbCommand(Sql, Conexao)
-            cmd.Parameters.AddWithValue("@documento", CStr(UltimoPedido))
+            cmd.Parameters.AddWithValue("@documento", UltimoPedido)
             MyDR = cmd.ExecuteReader
             If MyDR.Read Then
                 PedIncluidoNoCaixa = True

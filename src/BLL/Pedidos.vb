@@ -6,10 +6,6 @@ Namespace BLL
             Return New DAO.Pedidos().ConsultarPedido(numero)
         End Function
 
-        Public Function ConsultarPedidoItens(ByVal numero As String) As List(Of Model.Pedidos)
-            Return New DAO.Pedidos().ConsultarPedidoItens(numero)
-        End Function
-
     End Class
 
 End Namespace

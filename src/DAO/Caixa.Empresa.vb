@@ -377,8 +377,7 @@ Namespace DAO
 
             End If
 
-            ' h and NomeEmpresa are the razão social under the names the printing code reads.
-            Empresa.h = Empresa.Empresa
+            ' NomeEmpresa is the razão social under the name the printing code reads.
             Empresa.NomeEmpresa = Empresa.Empresa
 
             If (IsDBNull(MyDR.Item("Identificadores"))) Then

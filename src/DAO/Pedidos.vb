@@ -19,14 +19,6 @@ Namespace DAO
 
         End Function
 
-        ''' <summary>
-        ''' The same list: the caller takes the order's cupom flag from element 0 and reverses the
-        ''' stock of the items from element 1 on.
-        ''' </summary>
-        Public Function ConsultarPedidoItens(ByVal numero As String) As List(Of Model.Pedidos)
-            Return ConsultarPedido(numero)
-        End Function
-
         Private Function AtualizaCampos() As Model.Pedidos
             Dim Pedido As New Model.Pedidos
             Pedido.número = MyDR.Item("número")

@@ -34,7 +34,6 @@ Namespace Model
         Public Property TipoDataSQL As String
         Public Property TipoBcoDados As String
         Public Property Porta As String
-        Public Property h As String
         Public Property NomeEmpresa As String
         Public Property Identificadores As String
 

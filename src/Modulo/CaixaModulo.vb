@@ -168,10 +168,6 @@ Err_Fu_le_Meuini:
         End Try
     End Sub
 
-    Sub SetPrinterDefault(nome As String)
-        SetDefaultPrinter(nome)
-    End Sub
-
     Sub log(texto As String, arquivo As String)
         File.AppendAllText(arquivo, texto & vbCrLf)
     End Sub

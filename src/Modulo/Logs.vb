@@ -7,12 +7,6 @@ Public Class MeuLog
     End Sub
 End Class
 
-Public Class MeuLogObs2
-    Shared Sub log(texto As String, arquivo As String)
-        File.AppendAllText(arquivo, texto & vbCrLf)
-    End Sub
-End Class
-
 Public Class LogSefaz
     ' Grava o texto ini inteiro (sat.ini, NFE\<nota>.txt).
     Shared Sub log(texto As String, arquivo As String)
