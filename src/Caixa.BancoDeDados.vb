@@ -29,7 +29,7 @@ Partial Public Class Caixa
         MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
         Dim ultimo As Double
         Dim contador As Integer
-        Dim ListaDeMensgem As String
+        Dim ListaDeMensagem As String
         ' With no NFC-e in the window there is nothing to compare, so no dialog or email is
         ' raised.
         If MyDR.Read Then
@@ -40,7 +40,7 @@ Partial Public Class Caixa
         ' Val turns a non-numeric número into 0, which then acts as the starting number.
         ultimo = Val(MyDR.Item("número"))
         contador = 0
-        ListaDeMensgem = "Atenção! verificar com o suporte as ocorrências abaixo: <br>" & vbCrLf & vbCrLf
+        ListaDeMensagem = "Atenção! verificar com o suporte as ocorrências abaixo: <br>" & vbCrLf & vbCrLf
         Dim oEmail As New Email
 
         While MyDR.Read
@@ -56,7 +56,7 @@ Partial Public Class Caixa
                 ' 103 when row 104's motivo is empty or holds neither text.
                 While ultimo < Val(MyDR.Item("número"))
                     If IsDBNull(MyDR.Item("motivo")) OrElse Not (MyDR.Item("Motivo").ToString.Contains("Cancelamento") Or MyDR.Item("Motivo").ToString.Contains("INUTIL") Or MyDR.Item("Motivo").ToString.Contains("INUTIL.")) Then
-                        ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
+                        ListaDeMensagem = ListaDeMensagem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
                         contador += 1
                     End If
 
@@ -69,7 +69,7 @@ Partial Public Class Caixa
                 If Not MyDR.Item("motivo").ToString.Contains("Autorizado") Then
 
                     If Not (MyDR.Item("Motivo").ToString.Contains("Cancelamento") Or MyDR.Item("Motivo").ToString.Contains("INUTIL") Or MyDR.Item("Motivo").ToString.Contains("INUTIL.")) Then
-                        ListaDeMensgem = ListaDeMensgem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
+                        ListaDeMensagem = ListaDeMensagem & " - NFC-e " & ultimo & " não autorizada: " & MyDR.Item("Motivo") & "<br>" & vbCrLf
                         contador += 1
                     End If
 
@@ -90,11 +90,11 @@ Partial Public Class Caixa
             ' carries the full list.
             If contador > 20 Then
                 MsgBox("Atenção! existem mais de 20 números de notas pendentes, entrar em contado com o suporte.", MsgBoxStyle.Critical)
-                oEmail.EnviaEmail("suporte@fornecedor.example", Empresas.Fantasia & " - Existem mais de 100 notas pendentes", "Existem mais de 100 notas pendentes<br>" & vbCrLf & ListaDeMensgem, "", "", "")
+                oEmail.EnviaEmail("suporte@fornecedor.example", Empresas.Fantasia & " - Existem mais de 100 notas pendentes", "Existem mais de 100 notas pendentes<br>" & vbCrLf & ListaDeMensagem, "", "", "")
             Else
 
-                MsgBox(ListaDeMensgem, MsgBoxStyle.Critical)
-                oEmail.EnviaEmail("suporte@fornecedor.example", Empresas.Fantasia & " - NFC-e com erro", "Verificar as notas abaixo: <br>" & vbCrLf & ListaDeMensgem, "", "", "")
+                MsgBox(ListaDeMensagem, MsgBoxStyle.Critical)
+                oEmail.EnviaEmail("suporte@fornecedor.example", Empresas.Fantasia & " - NFC-e com erro", "Verificar as notas abaixo: <br>" & vbCrLf & ListaDeMensagem, "", "", "")
 
             End If
         End If
@@ -241,10 +241,8 @@ Partial Public Class Caixa
     End Sub
 
     Private Sub cbxSelecionaEmpresa_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cbxSelecionaEmpresa.KeyPress
-        Dim retorno As Short
-        retorno = Sonada(Asc(e.KeyChar))
         ' A key is swallowed whenever Sonada returns 0.
-        If retorno = 0 Then e.Handled = 1
+        If Sonada(Asc(e.KeyChar)) = 0 Then e.Handled = True
     End Sub
 
     Private Sub cbxSelecionaEmpresa_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxSelecionaEmpresa.SelectedIndexChanged
@@ -257,7 +255,7 @@ Partial Public Class Caixa
 
         Select Case e.KeyCode
 
-            Case 113 'f2
+            Case Keys.F2
 
                 ' baixaNoPedido chooses which list F2 reloads.
                 If baixaNoPedido = False Then
@@ -266,7 +264,7 @@ Partial Public Class Caixa
                     Baixados()
                 End If
 
-            Case 114 'f3
+            Case Keys.F3
 
                 LocalizarPedidos.ShowDialog()
 
@@ -312,10 +310,7 @@ Partial Public Class Caixa
 
                 End If
 
-                Dim Teste As Boolean
-
-                Teste = Verifica_Cancelado()
-                If Teste = True Then Exit Sub
+                If Verifica_Cancelado() Then Exit Sub
 
                 If baixaNoPedido = True Then
                     frmFormasPagtoDireto.ShowDialog()

@@ -26,7 +26,7 @@ Partial Public Class Caixa
             Baixados()
 
         Else
-            Baixados2()
+            BaixadosPorLancamento()
         End If
 
         ' When stock is lowered at the register, orders in this list can only be reprinted or have
@@ -272,7 +272,7 @@ Partial Public Class Caixa
         Lançamentos.ShowDialog()
     End Sub
 
-    Private Sub BtnECF_Click(sender As Object, e As EventArgs) Handles cmdSATCFe.Click
+    Private Sub cmdSATCFe_Click(sender As Object, e As EventArgs) Handles cmdSATCFe.Click
         frmSATExplore.ShowDialog()
         Exit Sub
 

@@ -16,7 +16,7 @@ Partial Public Class Caixa
     ''' </summary>
     Sub Impressao_Manual_Cupom_Fiscal()
         Dim TotalPagamentos As Decimal
-        Dim ProximoLanc As Integer
+        Dim UltimoLanc As Integer
 
         'prevencao
         Caixax = oCaixax.ConsultarcaixaPorDocumento(UltimoPedido)
@@ -27,13 +27,13 @@ Partial Public Class Caixa
             'verificar se existem pgtos da transacao duplicados (ANTES de fechar a venda)
         ElseIf Caixax.Count > 1 Then
             TotalPagamentos = 0
-            ProximoLanc = 0
-            ' ProximoLanc ends up holding the lancamento of the last entry in the list, so only
+            UltimoLanc = 0
+            ' UltimoLanc ends up holding the lancamento of the last entry in the list, so only
             ' that entry is removed. Entries 50 and 50 on an order of 50 total 100, so the last
             ' one is deleted.
             For i As Integer = 0 To Caixax.Count - 1
                 TotalPagamentos = TotalPagamentos + Caixax(i).valor
-                ProximoLanc = Caixax(i).lancamento
+                UltimoLanc = Caixax(i).lancamento
             Next
             If TotalPagamentos > ListaDePedidos(0).valor Then
                 If TipoBcoDados = "SQL" Then
@@ -51,7 +51,7 @@ Partial Public Class Caixa
                     ' lancamento.
                     cmd = New OleDbCommand(Sql, Conexao)
                     cmd.Parameters.AddWithValue("@documento", UltimoPedido)
-                    cmd.Parameters.AddWithValue("@lancamento", ProximoLanc)
+                    cmd.Parameters.AddWithValue("@lancamento", UltimoLanc)
                     cmd.ExecuteNonQuery()
                 Catch ex As Exception
                     LInhaLog += Now & " - erro excluindo pedidos duplicados em caixa: " & UltimoPedido & vbCrLf
@@ -181,16 +181,16 @@ Partial Public Class Caixa
     ''' False. A failed lookup shows a message and moves on to the next row.
     ''' </summary>
     Function Verifica_Cancelado() As Boolean
-        Dim totalvenda As Decimal
+        Dim Pedido As Decimal
 
         For Each row As DataGridViewRow In DataGridView1.SelectedRows
             ' Column 0 holds the order number used as the lookup key.
-            totalvenda = row.Cells(0).Value
+            Pedido = row.Cells(0).Value
             Try
 
                 ConexaoSAT = New OleDbConnection(ConnectionStringSAT)
                 If ConexaoSAT.State = ConnectionState.Closed Then ConexaoSAT.Open()
-                Sql = "select flag from pedidossat where pedido = " & totalvenda & " and flag = '2'"
+                Sql = "select flag from pedidossat where pedido = " & Pedido & " and flag = '2'"
                 cmd = New OleDbCommand(Sql, ConexaoSAT)
                 MyDR = cmd.ExecuteReader
                 ' The query already filters on flag = '2', so any row read means the receipt was
@@ -254,7 +254,7 @@ Partial Public Class Caixa
                 ' start, only a message is shown.
                 System.Diagnostics.Process.Start("Relatorios_Caixa.exe")
             Catch ex As Exception
-                MsgBox("Gerenciador de relatórios do Caixa: 'Relatorios_Caixa', não encontrado na pasta local.", 16, "Atenção!")
+                MsgBox("Gerenciador de relatórios do Caixa: 'Relatorios_Caixa', não encontrado na pasta local.", MsgBoxStyle.Critical, "Atenção!")
             End Try
             Exit Sub
 

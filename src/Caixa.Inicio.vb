@@ -230,7 +230,7 @@ Partial Public Class Caixa
                     rMonth = 12
                     rYear = rYear - 1
                 End If
-                Dim retorno As DialogResult = MsgBox("Deseja enviar os XMLS ref ao SAT Fiscal do mês de " & MonthName(rMonth, False) & " para contabilidade ?", MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question)
+                Dim retorno As DialogResult = MsgBox("Deseja enviar os XMLS ref ao SAT Fiscal do mês de " & MonthName(rMonth, False) & " para contabilidade ?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
                 ' Cancel records today as the send date. Yes opens the manager without changing
                 ' the stored date.
                 If retorno = Windows.Forms.DialogResult.Cancel Then
@@ -261,7 +261,7 @@ Partial Public Class Caixa
                 End If
             End If
 
-            Dim retorno As DialogResult = MsgBox("Deseja enviar os XMLS ref ao SAT Fiscal do mês de " & MonthName(Month(Today) - 1, False) & " para contabilidade ?", MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question)
+            Dim retorno As DialogResult = MsgBox("Deseja enviar os XMLS ref ao SAT Fiscal do mês de " & MonthName(Month(Today) - 1, False) & " para contabilidade ?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
             If retorno = Windows.Forms.DialogResult.Cancel Then
                 WritePrivateProfileString("SAT", "DataEnvioXML", Today.ToShortDateString, ArquivoIni)
             ElseIf retorno = Windows.Forms.DialogResult.Yes Then

@@ -27,15 +27,15 @@ Partial Public Class Caixa
         CarregarPedidos("p.data >= ?", Today.AddDays(-90))
     End Sub
 
-    ' Pedidos com estoque baixado no caixa (status 1); sem BaixarEstoque, os do botão Baixados (Baixados2), para que
+    ' Pedidos com estoque baixado no caixa (status 1); sem BaixarEstoque, os do botão Baixados (BaixadosPorLancamento), para que
     ' F2, Atualizar e o timer mostrem o que o botão mostrou.
     Sub Baixados()
-        If BaixaEstoqueCaixa <> "S" Then Baixados2() : Exit Sub
+        If BaixaEstoqueCaixa <> "S" Then BaixadosPorLancamento() : Exit Sub
         CarregarPedidos("p.status = '1' and p.data >= ?", DataBaixados())
     End Sub
 
     ' Pedidos com lançamento no caixa.
-    Sub Baixados2()
+    Sub BaixadosPorLancamento()
         CarregarPedidos("p.número in (select documento from caixa where data >= ?)", DataBaixados())
     End Sub
 
@@ -96,11 +96,11 @@ Partial Public Class Caixa
         totrows.Text = Tabela.Rows.Count & " Linhas"
         If DataGridView1.RowCount > 0 Then DataGridView1.CurrentCell = DataGridView1.Rows(0).Cells(0)
         Soma_Pedidos_Selecionados()
-        Preenche_Datagridview2()
+        Preenche_dgvProdutos()
     End Sub
 
     ' Itens do pedido atual.
-    Sub Preenche_Datagridview2()
+    Sub Preenche_dgvProdutos()
         Dim Tabela As New DataTable
         For Each coluna As String In {"produto", "descrição", "qte", "valor", "desconto", "CSOSN", "NCM", "CST"}
             Tabela.Columns.Add(coluna)
@@ -131,7 +131,7 @@ Partial Public Class Caixa
     Private Sub DataGridView1_CellClick(sender As Object, e As EventArgs) Handles DataGridView1.CellClick, DataGridView1.CellDoubleClick, DataGridView1.Click
         If DataGridView1.RowCount > 0 Then
             Soma_Pedidos_Selecionados()
-            Preenche_Datagridview2()
+            Preenche_dgvProdutos()
         End If
     End Sub
 
@@ -142,7 +142,7 @@ Partial Public Class Caixa
             If Linha.Cells(coluna).Value.ToString.Trim = valor.Trim Then
                 DataGridView1.CurrentCell = Linha.Cells(0)
                 Soma_Pedidos_Selecionados()
-                Preenche_Datagridview2()
+                Preenche_dgvProdutos()
                 Return True
             End If
         Next

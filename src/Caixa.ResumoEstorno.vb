@@ -181,7 +181,7 @@ Partial Public Class Caixa
         If e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.F1 Then
             If DataGridView1.RowCount > 0 Then
                 Soma_Pedidos_Selecionados()
-                Preenche_Datagridview2()
+                Preenche_dgvProdutos()
             End If
         End If
     End Sub
