@@ -467,7 +467,7 @@ Partial Public Class Caixa
 
                 If EmitirSat Then
                     ' The receipt is issued only when EmitirSat is set and the CPF step did not
-                    ' set ws_erro to "1".
+                    ' set ws_erro to 1.
                     If Not ws_erro = 1 Then
                         NúmeroDoPedido = UltimoPedido
                         NFCe_Gerenciador.ShowDialog()

@@ -226,7 +226,7 @@ Partial Public Class Caixa
     Private Sub cmdRelatorios_Click(sender As Object, e As EventArgs) Handles cmdRelatorios.Click
         Analitico = False
         VerificarPermissao()
-        ' VerificarPermissao leaves ws_erro at "1" when the user may not see reports.
+        ' VerificarPermissao leaves ws_erro at 1 when the user may not see reports.
         If ws_erro = 1 Then Exit Sub
         If Fu_le_Meuini("Caixa", "Fechamento40Colunas", 3).Trim.ToUpper = "S" Then
             If MsgBox("Imprimir Analítico/Detalhes ?", vbQuestion + vbYesNo) = vbYes Then

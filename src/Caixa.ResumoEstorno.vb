@@ -31,7 +31,7 @@ Partial Public Class Caixa
             Caixax = oCaixa.ConsultarCaixaPorRecebimento(Mid(DataDoCaixa.Value, 7, 4) & "/" & Mid(DataDoCaixa.Value, 4, 2) & "/" & Mid(DataDoCaixa.Value, 1, 2))
         End If
 
-        ' ws_erro "1" tells the caller nothing was printed for this date.
+        ' ws_erro 1 tells the caller nothing was printed for this date.
         If Caixax Is Nothing Then
             MsgBox("Não existem movimento para a data informada.", vbCritical)
             ws_erro = 1
@@ -154,7 +154,7 @@ Partial Public Class Caixa
                 MsgBox("Erro Durante Leitura de Permissões de Usuário: " + Err.Description)
             End Try
         End If
-        ' Only the query right gates this screen. ws_erro "1" tells the caller to stop.
+        ' Only the query right gates this screen. ws_erro 1 tells the caller to stop.
         If PermissãoParaConsultar = False Then
             MsgBox("Usuário Sem Permissão.", MsgBoxStyle.Critical)
             ws_erro = 1

@@ -1,7 +1,7 @@
 Public Class FrmCPF
 
     ' cmdCFe_Click clears TxtCPF, ws_cpf and ws_erro before showing this dialog, then issues the
-    ' NFC-e only when EmitirSat is set and ws_erro is not "1".
+    ' NFC-e only when EmitirSat is set and ws_erro is not 1.
     Private Sub FrmCPF_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         EmitirSat = False
         TxtCPF.Select()

@@ -92,8 +92,8 @@ Partial Public Class NFCe_Gerenciador
                 Else
                     ICM_Aliq_ICM = 0
                 End If
-                ' ws_TotalNotaCalculado = products + IPI + ST + freight − discount. For example, 100 + 5 + 3 + 2
-                ' − 10 = 100.
+                ' ws_TotalNotaCalculado = products + IPI + ST + freight − discount. For example,
+                ' 100 + 5 + 3 + 2 − 10 = 100.
                 ws_TotalNotaCalculado = Format((Fatura.TotalProdutos + Fatura.ValorIpi + Fatura.IcmSubst + Fatura.Frete) - ws_desconto, "")
                 If Not IsDBNull(Trim(Empresa.Ibge)) Then
                     ws_Ibge = Trim(Empresa.Ibge)
@@ -226,8 +226,8 @@ Partial Public Class NFCe_Gerenciador
                 Else
                     ws_linha = ws_linha & "Email=" & Trim(Cliente.Email) & vbCrLf
                 End If
-                ' Code 202 adds the ST value and code 203 adds the ST base into ws_BaseIcmsOpPropria, which
-                ' feeds the own-operation message after the loop.
+                ' Code 202 adds the ST value and code 203 adds the ST base into ws_BaseIcmsOpPropria,
+                ' which feeds the own-operation message after the loop.
                 ws_linha = ws_linha & "xLgr=" & Mid(Trim(SubstituiAcentos(Endereço.Rua)) & " ", 1, 60) & vbCrLf
                 ' A blank street number is sent as S/N.
                 ws_linha = ws_linha & "nro=" & IIf(Trim(Endereço.Numero) = "", "S/N", Trim(Endereço.Numero)) & vbCrLf

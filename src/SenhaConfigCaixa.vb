@@ -1,6 +1,7 @@
 Public Class SenhaConfigCaixa
 
-    ' The fixed password SenhaNova (the first value of [SAT] SenhaConfig, which FrmSenha_ConfigSAT reads).
+    ' The fixed password SenhaNova (the first value of [SAT] SenhaConfig, which
+    ' FrmSenha_ConfigSAT reads).
     Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
 
         If txtSenha.Text = "SenhaNova" Then

@@ -407,7 +407,6 @@ Public Class frmFormasPagtoDireto
         ' Each code in FormaPagamento adds one entry to Valor and, when its lookup finds a row,
         ' one to DescFormaPagto. Valor(indice) is paired with DescFormaPagto(indice) by position,
         ' so the two lists must keep the same order.
-
         For indice As Integer = 0 To DescFormaPagto.Count - 1
             ' Busca último lançamento (dentro do for para sair sempre registro com 1 a mais)
             Try
